@@ -1,0 +1,57 @@
+Partial Class MainForm
+    Inherits DevExpress.XtraBars.Ribbon.RibbonForm
+
+    Friend WithEvents bbiHistOpenUrl As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents bbiHistCopyUrl As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents bbiHistCopyRow As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents popupHistoryMenu As DevExpress.XtraBars.PopupMenu
+    Friend WithEvents pnlDashboardHost As DevExpress.XtraEditors.PanelControl
+    Friend WithEvents pnlDashboardCard As DevExpress.XtraEditors.PanelControl
+    Friend WithEvents tblDashboard As TableLayoutPanel
+    Friend WithEvents tblMonitorIndicator As TableLayoutPanel
+    Friend WithEvents lblMonitorState As DevExpress.XtraEditors.LabelControl
+    Friend WithEvents lblNextRunDetail As DevExpress.XtraEditors.LabelControl
+    Friend WithEvents tblStatusPills As TableLayoutPanel
+    Friend WithEvents pnlPillCritical As DevExpress.XtraEditors.PanelControl
+    Friend WithEvents lblPillCritical As DevExpress.XtraEditors.LabelControl
+    Friend WithEvents pnlPillWarning As DevExpress.XtraEditors.PanelControl
+    Friend WithEvents lblPillWarning As DevExpress.XtraEditors.LabelControl
+    Friend WithEvents pnlPillHealthy As DevExpress.XtraEditors.PanelControl
+    Friend WithEvents lblPillHealthy As DevExpress.XtraEditors.LabelControl
+    Friend WithEvents pnlPillTotal As DevExpress.XtraEditors.PanelControl
+    Friend WithEvents lblPillTotal As DevExpress.XtraEditors.LabelControl
+    Friend WithEvents pnlMainHost As DevExpress.XtraEditors.PanelControl
+    Friend WithEvents tabMainViews As DevExpress.XtraTab.XtraTabControl
+    Friend WithEvents tpSites As DevExpress.XtraTab.XtraTabPage
+    Friend WithEvents gridSites As DevExpress.XtraGrid.GridControl
+    Friend WithEvents gvSites As DevExpress.XtraGrid.Views.Grid.GridView
+    Friend WithEvents colSiteEnabled As DevExpress.XtraGrid.Columns.GridColumn
+    Friend WithEvents colSiteStatus As DevExpress.XtraGrid.Columns.GridColumn
+    Friend WithEvents colSiteName As DevExpress.XtraGrid.Columns.GridColumn
+    Friend WithEvents colSiteUrl As DevExpress.XtraGrid.Columns.GridColumn
+    Friend WithEvents colSiteHttp As DevExpress.XtraGrid.Columns.GridColumn
+    Friend WithEvents colSiteSpeed As DevExpress.XtraGrid.Columns.GridColumn
+    Friend WithEvents colSiteSslDays As DevExpress.XtraGrid.Columns.GridColumn
+    Friend WithEvents colSiteSslExpiry As DevExpress.XtraGrid.Columns.GridColumn
+    Friend WithEvents colSiteTamper As DevExpress.XtraGrid.Columns.GridColumn
+    Friend WithEvents colSiteCheckedAt As DevExpress.XtraGrid.Columns.GridColumn
+    Friend WithEvents colSiteSummary As DevExpress.XtraGrid.Columns.GridColumn
+    Friend WithEvents tpHistory As DevExpress.XtraTab.XtraTabPage
+    Friend WithEvents gridHistory As DevExpress.XtraGrid.GridControl
+    Friend WithEvents gvHistory As DevExpress.XtraGrid.Views.Grid.GridView
+    Friend WithEvents colHistCheckedAt As DevExpress.XtraGrid.Columns.GridColumn
+    Friend WithEvents colHistEventType As DevExpress.XtraGrid.Columns.GridColumn
+    Friend WithEvents colHistStatus As DevExpress.XtraGrid.Columns.GridColumn
+    Friend WithEvents colHistSiteName As DevExpress.XtraGrid.Columns.GridColumn
+    Friend WithEvents colHistUrl As DevExpress.XtraGrid.Columns.GridColumn
+    Friend WithEvents colHistHttp As DevExpress.XtraGrid.Columns.GridColumn
+    Friend WithEvents colHistSpeed As DevExpress.XtraGrid.Columns.GridColumn
+    Friend WithEvents colHistSslDays As DevExpress.XtraGrid.Columns.GridColumn
+    Friend WithEvents colHistSslExpiry As DevExpress.XtraGrid.Columns.GridColumn
+    Friend WithEvents colHistTamper As DevExpress.XtraGrid.Columns.GridColumn
+    Friend WithEvents colHistDetail As DevExpress.XtraGrid.Columns.GridColumn
+    Friend WithEvents notifyIconMain As NotifyIcon
+    Friend WithEvents ctxTrayMenu As ContextMenuStrip
+    Friend WithEvents tsmiTrayShow As ToolStripMenuItem
+    Friend WithEvents tsmiTrayCheckAll As ToolStripMenuItem
+End Class
