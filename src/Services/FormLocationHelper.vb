@@ -13,11 +13,14 @@ Namespace Services
         Private Const ChildOffsetLogicalPx As Double = 80.0
 
         ''' <summary>
-        ''' A null form, or a DeviceDpi of zero or less, gives 1.0. For example, 144 DPI gives 1.5.
+        ''' A null form, or a screen DPI of zero or less, gives 1.0. For example, 144 DPI gives 1.5.
         ''' </summary>
         Public Shared Function GetDpiScale(form As Form) As Double
             If form Is Nothing Then Return 1.0
-            Dim dpi As Integer = form.DeviceDpi
+            Dim dpi As Integer
+            Using screenGraphics As Graphics = Graphics.FromHwnd(IntPtr.Zero)
+                dpi = CInt(screenGraphics.DpiX)
+            End Using
             If dpi <= 0 Then dpi = 96
             Return dpi / 96.0
         End Function
