@@ -266,7 +266,7 @@ Partial Public Class MainForm
             ' Clear and refill the existing lists instead of replacing them. The fields are
             ' ReadOnly, and the same instances stay bound to the grids.
             _sites.Clear()
-            For Each site In savedSites
+            For Each site As MonitoredSite In savedSites
                 _sites.Add(site)
             Next
 

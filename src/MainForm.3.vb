@@ -162,7 +162,7 @@ Partial Public Class MainForm
             Return
         End If
 
-        Using dialog As New SiteEditDialog(site, Function(url As String) IsDuplicateUrl(url, site))
+        Using dialog As New SiteEditDialog(site, Function(url As String) IsDuplicateUrl(url, site.Id))
             If dialog.ShowDialog(Me) <> DialogResult.OK Then Return
 
             ' Both sides go through GetEffectiveExcludePatterns, so edits to blank lines, "#"
@@ -531,7 +531,7 @@ Partial Public Class MainForm
         End Select
     End Sub
 
-    Private Sub gvSites_FocusedRowChanged(sender As Object, e As FocusedRowChangedEventArgs) Handles gvSites.FocusedRowChanged
+    Private Sub gvSites_FocusedRowChanged(sender As Object, e As FocusedRowChangedEventArgs) Handles gvSites.FocusedRowChanged, gvHistory.FocusedRowChanged
         UpdateButtonStates()
     End Sub
 

@@ -1,3 +1,4 @@
+Imports DevExpress.XtraEditors
 Imports DevExpress.XtraGrid.Views.Grid
 Imports SiteHealthMonitor.Models
 Imports SiteHealthMonitor.Services
@@ -104,6 +105,106 @@ Partial Public Class MainForm
         If oldIcon IsNot Nothing Then
             oldIcon.Dispose()
         End If
+    End Sub
+
+    ''' <summary>
+    ''' gvSites のフォーカス行のサイト。行が無い、またはデータ行でない場合は Nothing。
+    ''' </summary>
+    Private Function GetFocusedSite() As MonitoredSite
+        Return TryCast(gvSites.GetRow(gvSites.FocusedRowHandle), MonitoredSite)
+    End Function
+
+    Private Function GetFocusedHistoryEntry() As MonitorHistoryEntry
+        Return TryCast(gvHistory.GetRow(gvHistory.FocusedRowHandle), MonitorHistoryEntry)
+    End Function
+
+    ''' <summary>
+    ''' ダッシュボード帯（定期監視の稼働状態・次回自動巡回・件数ピル）を現在の状態で描き直す。
+    ''' </summary>
+    Private Sub UpdateDashboardStrip()
+        If IsClosingOrDisposed() Then Return
+
+        If _isChecking Then
+            lblMonitorState.Text = "監視チェック実行中..."
+            lblMonitorState.Appearance.ForeColor = ColorRunningBlue
+            lblMonitorState.ImageOptions.SvgImage = SvgIconProvider.GetIcon(AppIcon.StatusDotRunning)
+        ElseIf _settings.ScheduleEnabled Then
+            lblMonitorState.Text = String.Format("定期監視：稼働中（{0}時間ごと）", _settings.ScheduleIntervalHours)
+            lblMonitorState.Appearance.ForeColor = ColorHealthyFg
+            lblMonitorState.ImageOptions.SvgImage = SvgIconProvider.GetIcon(AppIcon.StatusDotActive)
+        Else
+            lblMonitorState.Text = "定期監視：停止中"
+            lblMonitorState.Appearance.ForeColor = ColorMutedFg
+            lblMonitorState.ImageOptions.SvgImage = SvgIconProvider.GetIcon(AppIcon.StatusDotIdle)
+        End If
+
+        If _settings.ScheduleEnabled AndAlso _nextScheduledRunAt.HasValue Then
+            lblNextRunDetail.Text = String.Format("次回自動巡回：{0:HH:mm}", _nextScheduledRunAt.Value)
+        Else
+            lblNextRunDetail.Text = "次回自動巡回：停止中（上部の［詳細設定］から有効化できます）"
+        End If
+
+        ' 異常・警告・正常は監視有効のサイトだけを数え、登録は全サイトを数える。
+        Dim enabledSites As IEnumerable(Of MonitoredSite) = _sites.Where(Function(s) s.IsEnabled)
+        SetStatusPill(pnlPillCritical, lblPillCritical, "異常", enabledSites.Count(Function(s) s.OverallStatus = OverallHealthStatus.Critical),
+                      ColorCriticalBg, ColorCriticalFg, ColorCriticalBorder, ColorMutedFg)
+        SetStatusPill(pnlPillWarning, lblPillWarning, "警告", enabledSites.Count(Function(s) s.OverallStatus = OverallHealthStatus.Warning),
+                      ColorWarningBg, ColorWarningFg, ColorWarningBorder, ColorMutedFg)
+        SetStatusPill(pnlPillHealthy, lblPillHealthy, "正常", enabledSites.Count(Function(s) s.OverallStatus = OverallHealthStatus.Healthy),
+                      ColorHealthyBg, ColorHealthyFg, ColorHealthyBorder, ColorHealthyFg)
+        lblPillTotal.Text = String.Format("<color=#64748B>登録</color>  <b>{0}件</b>", _sites.Count)
+    End Sub
+
+    ''' <summary>
+    ''' 件数が 1 件以上のピルだけを重要度の色で塗り、0 件のピルは既定の見た目に戻す。
+    ''' </summary>
+    Private Shared Sub SetStatusPill(panel As PanelControl, label As LabelControl, caption As String, count As Integer,
+                                     backColor As Color, foreColor As Color, borderColor As Color, zeroCountColor As Color)
+        Dim hasCount As Boolean = count > 0
+        label.Text = String.Format("<color=#64748B>{0}</color>  <b><color={1}>{2}件</color></b>",
+                                   caption, ColorTranslator.ToHtml(If(hasCount, foreColor, zeroCountColor)), count)
+        panel.Appearance.BackColor = backColor
+        panel.Appearance.BorderColor = borderColor
+        panel.Appearance.Options.UseBackColor = hasCount
+        panel.Appearance.Options.UseBorderColor = hasCount
+    End Sub
+
+    ''' <summary>
+    ''' デザイナで無効にしてある操作を、チェック実行中かどうか・選択・履歴の有無から有効/無効にする。
+    ''' サイトを変更する操作はチェック実行中は無効。
+    ''' </summary>
+    Private Sub UpdateButtonStates()
+        If IsClosingOrDisposed() Then Return
+
+        Dim isIdle As Boolean = Not _isChecking
+        Dim selectedSites As List(Of MonitoredSite) = GetSelectedSites()
+        Dim hasSelection As Boolean = selectedSites.Count > 0
+        Dim hasFocusedSite As Boolean = GetFocusedSite() IsNot Nothing
+        Dim hasEnabledSite As Boolean = _sites.Any(Function(s) s.IsEnabled)
+        Dim hasFocusedHistory As Boolean = GetFocusedHistoryEntry() IsNot Nothing
+
+        bbiCheckAll.Enabled = isIdle AndAlso hasEnabledSite
+        tsmiTrayCheckAll.Enabled = isIdle AndAlso hasEnabledSite
+        bbiCheckSelected.Enabled = isIdle AndAlso hasSelection
+        ' 停止を要求した後は、チェックが終わるまで無効のまま
+        bbiCancelCheck.Enabled = _isChecking AndAlso _cts IsNot Nothing AndAlso Not _cts.IsCancellationRequested
+
+        bbiEditSite.Enabled = isIdle AndAlso hasFocusedSite
+        bbiDeleteSite.Enabled = isIdle AndAlso hasSelection
+        bbiToggleSiteEnabled.Enabled = isIdle AndAlso hasSelection
+        bbiApproveSelected.Enabled = isIdle AndAlso selectedSites.Any(Function(s) s.CanApproveCurrentState)
+        bbiResetBaseline.Enabled = isIdle AndAlso selectedSites.Any(Function(s) s.HasBaseline)
+        bbiShowSiteDetail.Enabled = hasFocusedSite
+        bbiOpenInBrowser.Enabled = hasFocusedSite
+        bbiCopyUrl.Enabled = hasFocusedSite
+        bbiExportReportCsv.Enabled = _sites.Count > 0
+
+        bbiExportHistoryCsv.Enabled = _filteredHistory.Count > 0
+        bbiClearHistory.Enabled = _allHistory.Count > 0
+        bbiHistFocusSite.Enabled = hasFocusedHistory
+        bbiHistOpenUrl.Enabled = hasFocusedHistory
+        bbiHistCopyUrl.Enabled = hasFocusedHistory
+        bbiHistCopyRow.Enabled = hasFocusedHistory
     End Sub
 
     <Global.System.Diagnostics.DebuggerNonUserCodeAttribute()>

@@ -26,7 +26,7 @@ Partial Class MainForm
         Me.bbiHideToTray = New DevExpress.XtraBars.BarButtonItem()
         Me.bbiOpenManual = New DevExpress.XtraBars.BarButtonItem()
         Me.bbiCheckLatest = New DevExpress.XtraBars.BarButtonItem()
-        Me.bbiOpenSiriusOfficial = New DevExpress.XtraBars.BarButtonItem()
+        Me.bbiOpenDalrilinOfficial = New DevExpress.XtraBars.BarButtonItem()
         Me.bbiAbout = New DevExpress.XtraBars.BarButtonItem()
         Me.bbiShowSiteDetail = New DevExpress.XtraBars.BarButtonItem()
         Me.bbiResetBaseline = New DevExpress.XtraBars.BarButtonItem()
@@ -35,7 +35,7 @@ Partial Class MainForm
         Me.bbiCopyUrl = New DevExpress.XtraBars.BarButtonItem()
         Me.beiStatusProgress = New DevExpress.XtraBars.BarEditItem()
         Me.bsiStatusMessage = New DevExpress.XtraBars.BarStaticItem()
-        Me.bbiSiriusCredit = New DevExpress.XtraBars.BarButtonItem()
+        Me.bbiDalrilinCredit = New DevExpress.XtraBars.BarButtonItem()
         Me.popupSitesMenu = New DevExpress.XtraBars.PopupMenu(Me.components)
         Me.barManagerHistory = New DevExpress.XtraBars.BarManager(Me.components)
         Me.barHistoryToolbar = New DevExpress.XtraBars.Bar()
@@ -150,7 +150,7 @@ Partial Class MainForm
         Me.ribbonControlMain.AllowMinimizeRibbon = False
         Me.ribbonControlMain.Dock = System.Windows.Forms.DockStyle.Top
         Me.ribbonControlMain.ExpandCollapseItem.Id = 0
-        Me.ribbonControlMain.Items.AddRange(New DevExpress.XtraBars.BarItem() {Me.ribbonControlMain.ExpandCollapseItem, Me.bbiCheckAll, Me.bbiCheckSelected, Me.bbiCancelCheck, Me.bbiAddSite, Me.bbiEditSite, Me.bbiDeleteSite, Me.bbiImportCsv, Me.bbiExportReportCsv, Me.bbiSettings, Me.bbiApproveSelected, Me.bbiHideToTray, Me.bbiOpenManual, Me.bbiCheckLatest, Me.bbiOpenSiriusOfficial, Me.bbiAbout, Me.bbiShowSiteDetail, Me.bbiResetBaseline, Me.bbiToggleSiteEnabled, Me.bbiOpenInBrowser, Me.bbiCopyUrl, Me.beiStatusProgress, Me.bsiStatusMessage, Me.bbiSiriusCredit})
+        Me.ribbonControlMain.Items.AddRange(New DevExpress.XtraBars.BarItem() {Me.ribbonControlMain.ExpandCollapseItem, Me.bbiCheckAll, Me.bbiCheckSelected, Me.bbiCancelCheck, Me.bbiAddSite, Me.bbiEditSite, Me.bbiDeleteSite, Me.bbiImportCsv, Me.bbiExportReportCsv, Me.bbiSettings, Me.bbiApproveSelected, Me.bbiHideToTray, Me.bbiOpenManual, Me.bbiCheckLatest, Me.bbiOpenDalrilinOfficial, Me.bbiAbout, Me.bbiShowSiteDetail, Me.bbiResetBaseline, Me.bbiToggleSiteEnabled, Me.bbiOpenInBrowser, Me.bbiCopyUrl, Me.beiStatusProgress, Me.bsiStatusMessage, Me.bbiDalrilinCredit})
         Me.ribbonControlMain.Location = New System.Drawing.Point(0, 0)
         Me.ribbonControlMain.MaxItemId = 26
         Me.ribbonControlMain.Name = "ribbonControlMain"
@@ -209,7 +209,7 @@ Partial Class MainForm
         Me.rpgHelp.AllowTextClipping = False
         Me.rpgHelp.ItemLinks.Add(Me.bbiOpenManual)
         Me.rpgHelp.ItemLinks.Add(Me.bbiCheckLatest)
-        Me.rpgHelp.ItemLinks.Add(Me.bbiOpenSiriusOfficial)
+        Me.rpgHelp.ItemLinks.Add(Me.bbiOpenDalrilinOfficial)
         Me.rpgHelp.ItemLinks.Add(Me.bbiAbout)
         Me.rpgHelp.Name = "rpgHelp"
         Me.rpgHelp.ShowCaptionButton = False
@@ -316,12 +316,12 @@ Partial Class MainForm
         Me.bbiCheckLatest.Name = "bbiCheckLatest"
         Me.bbiCheckLatest.RibbonStyle = DevExpress.XtraBars.Ribbon.RibbonItemStyles.SmallWithText
         '
-        'bbiOpenSiriusOfficial
+        'bbiOpenDalrilinOfficial
         '
-        Me.bbiOpenSiriusOfficial.Caption = "WELDALIA公式サイト"
-        Me.bbiOpenSiriusOfficial.Id = 14
-        Me.bbiOpenSiriusOfficial.Name = "bbiOpenSiriusOfficial"
-        Me.bbiOpenSiriusOfficial.RibbonStyle = DevExpress.XtraBars.Ribbon.RibbonItemStyles.SmallWithText
+        Me.bbiOpenDalrilinOfficial.Caption = "WELDALIA公式サイト"
+        Me.bbiOpenDalrilinOfficial.Id = 14
+        Me.bbiOpenDalrilinOfficial.Name = "bbiOpenDalrilinOfficial"
+        Me.bbiOpenDalrilinOfficial.RibbonStyle = DevExpress.XtraBars.Ribbon.RibbonItemStyles.SmallWithText
         '
         'bbiAbout
         '
@@ -394,33 +394,33 @@ Partial Class MainForm
         Me.bsiStatusMessage.ItemAppearance.Normal.TextOptions.Trimming = DevExpress.Utils.Trimming.EllipsisCharacter
         Me.bsiStatusMessage.Name = "bsiStatusMessage"
         '
-        'bbiSiriusCredit
+        'bbiDalrilinCredit
         '
-        Me.bbiSiriusCredit.Alignment = DevExpress.XtraBars.BarItemLinkAlignment.Right
-        Me.bbiSiriusCredit.Caption = "提供：HP作成ソフト WELDALIA（https://www.vendor.example/）"
-        Me.bbiSiriusCredit.Hint = "クリックしてWELDALIA公式サイトを開く"
-        Me.bbiSiriusCredit.Id = 23
-        Me.bbiSiriusCredit.ItemAppearance.Hovered.Font = New System.Drawing.Font("Yu Gothic UI", 8.5!, System.Drawing.FontStyle.Underline)
-        Me.bbiSiriusCredit.ItemAppearance.Hovered.ForeColor = System.Drawing.Color.FromArgb(CType(CType(30, Byte), Integer), CType(CType(58, Byte), Integer), CType(CType(138, Byte), Integer))
-        Me.bbiSiriusCredit.ItemAppearance.Hovered.Options.UseFont = True
-        Me.bbiSiriusCredit.ItemAppearance.Hovered.Options.UseForeColor = True
-        Me.bbiSiriusCredit.ItemAppearance.Normal.Font = New System.Drawing.Font("Yu Gothic UI", 8.5!, System.Drawing.FontStyle.Underline)
-        Me.bbiSiriusCredit.ItemAppearance.Normal.ForeColor = System.Drawing.Color.FromArgb(CType(CType(30, Byte), Integer), CType(CType(64, Byte), Integer), CType(CType(175, Byte), Integer))
-        Me.bbiSiriusCredit.ItemAppearance.Normal.Options.UseFont = True
-        Me.bbiSiriusCredit.ItemAppearance.Normal.Options.UseForeColor = True
-        Me.bbiSiriusCredit.ItemAppearance.Pressed.Font = New System.Drawing.Font("Yu Gothic UI", 8.5!, System.Drawing.FontStyle.Underline)
-        Me.bbiSiriusCredit.ItemAppearance.Pressed.ForeColor = System.Drawing.Color.FromArgb(CType(CType(30, Byte), Integer), CType(CType(58, Byte), Integer), CType(CType(138, Byte), Integer))
-        Me.bbiSiriusCredit.ItemAppearance.Pressed.Options.UseFont = True
-        Me.bbiSiriusCredit.ItemAppearance.Pressed.Options.UseForeColor = True
-        Me.bbiSiriusCredit.Name = "bbiSiriusCredit"
-        Me.bbiSiriusCredit.PaintStyle = DevExpress.XtraBars.BarItemPaintStyle.Caption
+        Me.bbiDalrilinCredit.Alignment = DevExpress.XtraBars.BarItemLinkAlignment.Right
+        Me.bbiDalrilinCredit.Caption = "提供：HP作成ソフト WELDALIA（https://www.vendor.example/）"
+        Me.bbiDalrilinCredit.Hint = "クリックしてWELDALIA公式サイトを開く"
+        Me.bbiDalrilinCredit.Id = 23
+        Me.bbiDalrilinCredit.ItemAppearance.Hovered.Font = New System.Drawing.Font("Yu Gothic UI", 8.5!, System.Drawing.FontStyle.Underline)
+        Me.bbiDalrilinCredit.ItemAppearance.Hovered.ForeColor = System.Drawing.Color.FromArgb(CType(CType(30, Byte), Integer), CType(CType(58, Byte), Integer), CType(CType(138, Byte), Integer))
+        Me.bbiDalrilinCredit.ItemAppearance.Hovered.Options.UseFont = True
+        Me.bbiDalrilinCredit.ItemAppearance.Hovered.Options.UseForeColor = True
+        Me.bbiDalrilinCredit.ItemAppearance.Normal.Font = New System.Drawing.Font("Yu Gothic UI", 8.5!, System.Drawing.FontStyle.Underline)
+        Me.bbiDalrilinCredit.ItemAppearance.Normal.ForeColor = System.Drawing.Color.FromArgb(CType(CType(30, Byte), Integer), CType(CType(64, Byte), Integer), CType(CType(175, Byte), Integer))
+        Me.bbiDalrilinCredit.ItemAppearance.Normal.Options.UseFont = True
+        Me.bbiDalrilinCredit.ItemAppearance.Normal.Options.UseForeColor = True
+        Me.bbiDalrilinCredit.ItemAppearance.Pressed.Font = New System.Drawing.Font("Yu Gothic UI", 8.5!, System.Drawing.FontStyle.Underline)
+        Me.bbiDalrilinCredit.ItemAppearance.Pressed.ForeColor = System.Drawing.Color.FromArgb(CType(CType(30, Byte), Integer), CType(CType(58, Byte), Integer), CType(CType(138, Byte), Integer))
+        Me.bbiDalrilinCredit.ItemAppearance.Pressed.Options.UseFont = True
+        Me.bbiDalrilinCredit.ItemAppearance.Pressed.Options.UseForeColor = True
+        Me.bbiDalrilinCredit.Name = "bbiDalrilinCredit"
+        Me.bbiDalrilinCredit.PaintStyle = DevExpress.XtraBars.BarItemPaintStyle.Caption
         '
         'ribbonStatusBar
         '
         Me.ribbonStatusBar.Dock = System.Windows.Forms.DockStyle.Bottom
         Me.ribbonStatusBar.ItemLinks.Add(Me.beiStatusProgress)
         Me.ribbonStatusBar.ItemLinks.Add(Me.bsiStatusMessage)
-        Me.ribbonStatusBar.ItemLinks.Add(Me.bbiSiriusCredit)
+        Me.ribbonStatusBar.ItemLinks.Add(Me.bbiDalrilinCredit)
         Me.ribbonStatusBar.Location = New System.Drawing.Point(0, 733)
         Me.ribbonStatusBar.Name = "ribbonStatusBar"
         Me.ribbonStatusBar.Ribbon = Me.ribbonControlMain
