@@ -1,58 +1,20 @@
-' Stand-in for the DevExpress WinForms suite, which no package registry serves: DevExpress.Utils, .Utils.Svg and .Data, on plain WinForms.
+' Stand-in for the DevExpress WinForms suite, which no package registry serves: DevExpress.Utils, .Utils.Svg and .Data on plain WinForms.
 Imports System.Collections.ObjectModel
 Imports System.ComponentModel
 
 Namespace DevExpress.Utils
+    Public Enum DefaultBoolean : [Default] : [True] : [False] : End Enum
+    Public Enum HorzAlignment : [Default] : Near : Center : Far : End Enum
+    Public Enum VertAlignment : [Default] : Top : Center : Bottom : End Enum
+    Public Enum WordWrap : [Default] : Wrap : NoWrap : End Enum
+    Public Enum Trimming : [Default] : None : EllipsisCharacter : End Enum
+    Public Enum ToolTipType : [Default] : Standard : SuperTip : End Enum
+    Public Enum SvgImageColorizationMode : [Default] : CommonPalette : End Enum
 
-    Public Enum DefaultBoolean
-        [Default]
-        [True]
-        [False]
-    End Enum
-
-    Public Enum HorzAlignment
-        [Default]
-        Near
-        Center
-        Far
-    End Enum
-
-    Public Enum VertAlignment
-        [Default]
-        Top
-        Center
-        Bottom
-    End Enum
-
-    Public Enum WordWrap
-        [Default]
-        Wrap
-        NoWrap
-    End Enum
-
-    Public Enum Trimming
-        [Default]
-        None
-        EllipsisCharacter
-    End Enum
-
-    Public Enum ToolTipType
-        [Default]
-        Standard
-        SuperTip
-    End Enum
-
-    Public Enum SvgImageColorizationMode
-        [Default]
-        CommonPalette
-    End Enum
-
-    ''' <summary>A list whose owner hears of every change (the designer fills these with AddRange).</summary>
+    ''' <summary>A list that tells its owner of each item added and of each change (designers fill it with AddRange).</summary>
     Public Class DXCollection(Of T)
         Inherits Collection(Of T)
-
-        Friend Added As Action(Of T)
-        Friend Changed As Action
+        Friend Added As Action(Of T), Changed As Action
 
         Public Sub AddRange(values As IEnumerable(Of T))
             For Each value As T In values
@@ -62,12 +24,6 @@ Namespace DevExpress.Utils
 
         Protected Overrides Sub InsertItem(index As Integer, item As T)
             MyBase.InsertItem(index, item)
-            Added?.Invoke(item)
-            Changed?.Invoke()
-        End Sub
-
-        Protected Overrides Sub SetItem(index As Integer, item As T)
-            MyBase.SetItem(index, item)
             Added?.Invoke(item)
             Changed?.Invoke()
         End Sub
@@ -83,6 +39,7 @@ Namespace DevExpress.Utils
         End Sub
     End Class
 
+    ''' <summary>Which of the appearance's values are used; each change raises the appearance's Changed event.</summary>
     Public Class AppearanceOptions
         Private ReadOnly _owner As AppearanceObject
         Private _useFont, _useForeColor, _useBackColor, _useBorderColor, _useTextOptions As Boolean
@@ -96,7 +53,8 @@ Namespace DevExpress.Utils
                 Return _useFont
             End Get
             Set(value As Boolean)
-                _useFont = value : _owner.OnChanged()
+                _useFont = value
+                _owner.OnChanged()
             End Set
         End Property
 
@@ -105,7 +63,8 @@ Namespace DevExpress.Utils
                 Return _useForeColor
             End Get
             Set(value As Boolean)
-                _useForeColor = value : _owner.OnChanged()
+                _useForeColor = value
+                _owner.OnChanged()
             End Set
         End Property
 
@@ -114,7 +73,8 @@ Namespace DevExpress.Utils
                 Return _useBackColor
             End Get
             Set(value As Boolean)
-                _useBackColor = value : _owner.OnChanged()
+                _useBackColor = value
+                _owner.OnChanged()
             End Set
         End Property
 
@@ -123,7 +83,8 @@ Namespace DevExpress.Utils
                 Return _useBorderColor
             End Get
             Set(value As Boolean)
-                _useBorderColor = value : _owner.OnChanged()
+                _useBorderColor = value
+                _owner.OnChanged()
             End Set
         End Property
 
@@ -132,76 +93,31 @@ Namespace DevExpress.Utils
                 Return _useTextOptions
             End Get
             Set(value As Boolean)
-                _useTextOptions = value : _owner.OnChanged()
+                _useTextOptions = value
+                _owner.OnChanged()
             End Set
         End Property
     End Class
 
+    ''' <summary>Text layout; LabelControl reads it when painting.</summary>
     Public Class TextOptions
-        Private ReadOnly _owner As AppearanceObject
-        Private _h As HorzAlignment, _v As VertAlignment, _wrap As WordWrap, _trim As Trimming
-
-        Friend Sub New(owner As AppearanceObject)
-            _owner = owner
-        End Sub
-
         Public Property HAlignment As HorzAlignment
-            Get
-                Return _h
-            End Get
-            Set(value As HorzAlignment)
-                _h = value : _owner.OnChanged()
-            End Set
-        End Property
-
         Public Property VAlignment As VertAlignment
-            Get
-                Return _v
-            End Get
-            Set(value As VertAlignment)
-                _v = value : _owner.OnChanged()
-            End Set
-        End Property
-
         Public Property WordWrap As WordWrap
-            Get
-                Return _wrap
-            End Get
-            Set(value As WordWrap)
-                _wrap = value : _owner.OnChanged()
-            End Set
-        End Property
-
         Public Property Trimming As Trimming
-            Get
-                Return _trim
-            End Get
-            Set(value As Trimming)
-                _trim = value : _owner.OnChanged()
-            End Set
-        End Property
-
-        ''' <summary>The WinForms alignment for these options (top-left where not set).</summary>
-        Friend Function ToContentAlignment() As ContentAlignment
-            Dim col As Integer = If(_h = HorzAlignment.Center, 1, If(_h = HorzAlignment.Far, 2, 0))
-            Dim row As Integer = If(_v = VertAlignment.Center, 1, If(_v = VertAlignment.Bottom, 2, 0))
-            Return CType(1 << (row * 4 + col), ContentAlignment)
-        End Function
     End Class
 
-    ''' <summary>Font and colours of a control or painted element. Setting a value also sets its Use option.</summary>
+    ''' <summary>Font and colours of a control or a painted element. Setting a value also sets its Use option.</summary>
     Public Class AppearanceObject
         Private _font As Font
         Private _foreColor, _backColor, _borderColor As Color
         Private _fontStyleDelta As FontStyle
-
-        Public Event Changed As EventHandler
         Public ReadOnly Property Options As AppearanceOptions
-        Public ReadOnly Property TextOptions As TextOptions
+        Public ReadOnly Property TextOptions As New TextOptions()
+        Public Event Changed As EventHandler
 
         Public Sub New()
             Options = New AppearanceOptions(Me)
-            TextOptions = New TextOptions(Me)
         End Sub
 
         Friend Sub OnChanged()
@@ -213,7 +129,8 @@ Namespace DevExpress.Utils
                 Return If(_font, Control.DefaultFont)
             End Get
             Set(value As Font)
-                _font = value : Options.UseFont = value IsNot Nothing
+                _font = value
+                Options.UseFont = value IsNot Nothing
             End Set
         End Property
 
@@ -222,7 +139,8 @@ Namespace DevExpress.Utils
                 Return _foreColor
             End Get
             Set(value As Color)
-                _foreColor = value : Options.UseForeColor = Not value.IsEmpty
+                _foreColor = value
+                Options.UseForeColor = Not value.IsEmpty
             End Set
         End Property
 
@@ -231,7 +149,8 @@ Namespace DevExpress.Utils
                 Return _backColor
             End Get
             Set(value As Color)
-                _backColor = value : Options.UseBackColor = Not value.IsEmpty
+                _backColor = value
+                Options.UseBackColor = Not value.IsEmpty
             End Set
         End Property
 
@@ -240,7 +159,8 @@ Namespace DevExpress.Utils
                 Return _borderColor
             End Get
             Set(value As Color)
-                _borderColor = value : Options.UseBorderColor = Not value.IsEmpty
+                _borderColor = value
+                Options.UseBorderColor = Not value.IsEmpty
             End Set
         End Property
 
@@ -249,16 +169,17 @@ Namespace DevExpress.Utils
                 Return _fontStyleDelta
             End Get
             Set(value As FontStyle)
-                _fontStyleDelta = value : OnChanged()
+                _fontStyleDelta = value
+                OnChanged()
             End Set
         End Property
 
-        ''' <summary>Applies the used font (plus FontStyleDelta) and colours to a control; unused ones go back to the control's defaults.</summary>
-        Friend Sub ApplyTo(c As Control, Optional applyBackColor As Boolean = True)
+        ''' <summary>Puts the used font (plus FontStyleDelta) and colours on a control; unused ones go back to the control's defaults.</summary>
+        Friend Sub ApplyTo(c As Control, Optional withBackColor As Boolean = True)
             If Options.UseFont AndAlso _font IsNot Nothing Then c.Font = _font Else c.ResetFont()
             If _fontStyleDelta <> FontStyle.Regular Then c.Font = New Font(c.Font, c.Font.Style Or _fontStyleDelta)
             If Options.UseForeColor AndAlso Not _foreColor.IsEmpty Then c.ForeColor = _foreColor Else c.ResetForeColor()
-            If Not applyBackColor Then Return
+            If Not withBackColor Then Return
             If Options.UseBackColor AndAlso Not _backColor.IsEmpty Then c.BackColor = _backColor Else c.ResetBackColor()
         End Sub
     End Class
@@ -266,7 +187,7 @@ Namespace DevExpress.Utils
     Public Class SuperToolTip
         Public ReadOnly Property Items As New SuperToolTipItems()
 
-        ''' <summary>The title and text lines as one plain tooltip text.</summary>
+        ''' <summary>The title and the text lines, one a line.</summary>
         Public Overrides Function ToString() As String
             Return String.Join(Environment.NewLine, Items.Lines)
         End Function
@@ -284,58 +205,27 @@ Namespace DevExpress.Utils
         End Sub
     End Class
 
-    ''' <summary>Shows the super tips of the controls that use it, as a plain WinForms ToolTip.</summary>
+    ''' <summary>Shows the super tips of the controls and bar items that use it, as a plain WinForms ToolTip.</summary>
     Public Class ToolTipController
         Inherits Component
-
-        Private ReadOnly _tip As New ToolTip()
-
-        Public Sub New()
-            _tip.ShowAlways = True
-        End Sub
-
-        Public Sub New(container As IContainer)
-            Me.New()
-            container.Add(Me)
-        End Sub
-
-        Public Property AutoPopDelay As Integer
-            Get
-                Return _tip.AutoPopDelay
-            End Get
-            Set(value As Integer)
-                _tip.AutoPopDelay = value
-            End Set
-        End Property
-
-        Public Property InitialDelay As Integer
-            Get
-                Return _tip.InitialDelay
-            End Get
-            Set(value As Integer)
-                _tip.InitialDelay = value
-            End Set
-        End Property
-
-        Public Property ReshowDelay As Integer
-            Get
-                Return _tip.ReshowDelay
-            End Get
-            Set(value As Integer)
-                _tip.ReshowDelay = value
-            End Set
-        End Property
-
+        Private ReadOnly _tip As New ToolTip() With {.ShowAlways = True}
+        Public Property AutoPopDelay As Integer = 5000
+        Public Property InitialDelay As Integer = 500
+        Public Property ReshowDelay As Integer = 100
         Public Property ShowBeak As Boolean
         Public Property ToolTipType As ToolTipType
 
-        ''' <summary>The tooltip text the controller shows for a control (Nothing when none).</summary>
-        Public Function GetToolTipText(c As Control) As String
-            Dim text As String = _tip.GetToolTip(c)
-            Return If(String.IsNullOrEmpty(text), Nothing, text)
-        End Function
+        Public Sub New()
+        End Sub
+
+        Public Sub New(container As IContainer)
+            container.Add(Me)
+        End Sub
 
         Friend Sub SetText(c As Control, text As String)
+            _tip.AutoPopDelay = AutoPopDelay
+            _tip.InitialDelay = InitialDelay
+            _tip.ReshowDelay = ReshowDelay
             _tip.SetToolTip(c, text)
         End Sub
 
@@ -344,12 +234,10 @@ Namespace DevExpress.Utils
             MyBase.Dispose(disposing)
         End Sub
     End Class
-
 End Namespace
 
 Namespace DevExpress.Utils.Svg
-
-    ''' <summary>An SVG image, kept as its SVG text (this stand-in does not draw it).</summary>
+    ''' <summary>An SVG image kept as its text (this stand-in does not draw it).</summary>
     Public Class SvgImage
         Public ReadOnly Property SvgText As String
 
@@ -363,13 +251,10 @@ Namespace DevExpress.Utils.Svg
             End Using
         End Function
     End Class
-
 End Namespace
 
 Namespace DevExpress.Data
-
     Public Class SelectionChangedEventArgs
         Inherits EventArgs
     End Class
-
 End Namespace

@@ -1,4 +1,4 @@
-' Stand-in for the DevExpress WinForms suite, which no package registry serves: DevExpress.XtraEditors and its Controls and Repository namespaces, on plain WinForms.
+' Stand-in for the DevExpress WinForms suite, which no package registry serves: DevExpress.XtraEditors with its Controls and Repository namespaces, on plain WinForms.
 Imports System.ComponentModel
 Imports System.Text.RegularExpressions
 Imports DevExpress.Utils
@@ -7,21 +7,9 @@ Imports DevExpress.XtraEditors.Controls
 Imports DevExpress.XtraEditors.Repository
 
 Namespace DevExpress.XtraEditors.Controls
-
-    Public Enum BorderStyles
-        [Default]
-        NoBorder
-    End Enum
-
-    Public Enum ButtonPredefines
-        Combo
-    End Enum
-
-    Public Enum TextEditStyles
-        Standard
-        DisableTextEditor
-        HideTextEditor
-    End Enum
+    Public Enum BorderStyles : [Default] : NoBorder : End Enum
+    Public Enum ButtonPredefines : Combo : End Enum
+    Public Enum TextEditStyles : Standard : DisableTextEditor : HideTextEditor : End Enum
 
     Public Class EditorButton
         Public ReadOnly Property Kind As ButtonPredefines
@@ -30,34 +18,18 @@ Namespace DevExpress.XtraEditors.Controls
             Me.Kind = kind
         End Sub
     End Class
-
 End Namespace
 
 Namespace DevExpress.XtraEditors.Repository
-
-    ''' <summary>Editor settings; the editor (or bar item) showing them hears of each change.</summary>
+    ''' <summary>Editor settings; the editor showing them applies them at EndInit, when it is created and when its Items change.</summary>
     Public Class RepositoryItem
         Inherits Component
         Implements ISupportInitialize
-
-        Private _readOnly As Boolean
         Friend Changed As Action
         Public Property Name As String
+        Public Property [ReadOnly] As Boolean
         Public Property AutoHeight As Boolean = True
         Public ReadOnly Property Appearance As New AppearanceObject()
-
-        Public Sub New()
-            AddHandler Appearance.Changed, Sub() OnChanged()
-        End Sub
-
-        Public Property [ReadOnly] As Boolean
-            Get
-                Return _readOnly
-            End Get
-            Set(value As Boolean)
-                _readOnly = value : OnChanged()
-            End Set
-        End Property
 
         Protected Friend Sub OnChanged()
             Changed?.Invoke()
@@ -79,83 +51,26 @@ Namespace DevExpress.XtraEditors.Repository
 
     Public Class RepositoryItemMemoEdit
         Inherits RepositoryItemTextEdit
-        Private _scrollBars As ScrollBars
-
         Public Property ScrollBars As ScrollBars
-            Get
-                Return _scrollBars
-            End Get
-            Set(value As ScrollBars)
-                _scrollBars = value : OnChanged()
-            End Set
-        End Property
     End Class
 
     Public Class RepositoryItemComboBox
         Inherits RepositoryItemTextEdit
-        Private _style As TextEditStyles
-        Public ReadOnly Property Items As New DXCollection(Of Object)()
+        Public ReadOnly Property Items As New DXCollection(Of Object)() With {.Changed = AddressOf OnChanged}
         Public ReadOnly Property Buttons As New DXCollection(Of EditorButton)()
-
-        Public Sub New()
-            Items.Changed = AddressOf OnChanged
-        End Sub
-
         Public Property TextEditStyle As TextEditStyles
-            Get
-                Return _style
-            End Get
-            Set(value As TextEditStyles)
-                _style = value : OnChanged()
-            End Set
-        End Property
     End Class
 
     Public Class RepositoryItemCheckEdit
         Inherits RepositoryItem
-        Private _caption As String = ""
-
-        Public Property Caption As String
-            Get
-                Return _caption
-            End Get
-            Set(value As String)
-                _caption = value : OnChanged()
-            End Set
-        End Property
+        Public Property Caption As String = ""
     End Class
 
     Public Class RepositoryItemSpinEdit
         Inherits RepositoryItemTextEdit
-        Private _min, _max As Decimal
-        Private _isFloat As Boolean = True
-
         Public Property MinValue As Decimal
-            Get
-                Return _min
-            End Get
-            Set(value As Decimal)
-                _min = value : OnChanged()
-            End Set
-        End Property
-
         Public Property MaxValue As Decimal
-            Get
-                Return _max
-            End Get
-            Set(value As Decimal)
-                _max = value : OnChanged()
-            End Set
-        End Property
-
-        Public Property IsFloatValue As Boolean
-            Get
-                Return _isFloat
-            End Get
-            Set(value As Boolean)
-                _isFloat = value : OnChanged()
-            End Set
-        End Property
+        Public Property IsFloatValue As Boolean = True
     End Class
 
     Public Class RepositoryItemProgressBar
@@ -165,24 +80,13 @@ Namespace DevExpress.XtraEditors.Repository
         Public Property PercentView As Boolean
         Public Property ShowTitle As Boolean
     End Class
-
 End Namespace
 
 Namespace DevExpress.XtraEditors
+    Public Enum LabelAutoSizeMode : [Default] : None : Horizontal : Vertical : End Enum
+    Public Enum ImageAlignToText : None : LeftCenter : End Enum
 
-    Public Enum LabelAutoSizeMode
-        [Default]
-        None
-        Horizontal
-        Vertical
-    End Enum
-
-    Public Enum ImageAlignToText
-        None
-        LeftCenter
-    End Enum
-
-    ''' <summary>Form.OnDpiChanged and its event args are missing on Mono, so XtraForm offers its own.</summary>
+    ''' <summary>Mono lacks Form.OnDpiChanged and its event args, so XtraForm offers its own (nothing raises it on Mono).</summary>
     Public Class DpiChangedEventArgs
         Inherits EventArgs
     End Class
@@ -190,22 +94,21 @@ Namespace DevExpress.XtraEditors
     Public Class XtraForm
         Inherits Form
 
-        ''' <summary>Called when the form's DPI changes (nothing raises it on Mono).</summary>
         Protected Overridable Overloads Sub OnDpiChanged(e As DpiChangedEventArgs)
         End Sub
     End Class
 
-    ''' <summary>Controls with a super tip shown through a ToolTipController (SimpleButton, LabelControl).</summary>
+    ''' <summary>A control with a super tip, shown through its ToolTipController (SimpleButton, LabelControl).</summary>
     Public Interface BaseControl
         Property SuperTip As SuperToolTip
         Property ToolTipController As ToolTipController
     End Interface
 
-    ''' <summary>Puts a control's super tip on its controller, and takes it off the one it had before.</summary>
-    Friend Module ToolTipHelper
-        Sub Assign(c As Control, oldController As ToolTipController, newController As ToolTipController, tip As SuperToolTip)
-            If oldController IsNot Nothing AndAlso oldController IsNot newController Then oldController.SetText(c, Nothing)
-            If newController IsNot Nothing Then newController.SetText(c, tip?.ToString())
+    Friend Module ToolTips
+        ''' <summary>Shows a control's super tip through its controller, taking it off the previous one.</summary>
+        Sub Assign(c As Control, previous As ToolTipController, controller As ToolTipController, tip As SuperToolTip)
+            If previous IsNot Nothing AndAlso previous IsNot controller Then previous.SetText(c, Nothing)
+            controller?.SetText(c, tip?.ToString())
         End Sub
     End Module
 
@@ -217,36 +120,24 @@ Namespace DevExpress.XtraEditors
         Public Property ImageToTextIndent As Integer
     End Class
 
+    ''' <summary>A label drawn with its Appearance (font, colour, text options); with AllowHtmlString its tags are not shown (Text keeps them).</summary>
     Public Class LabelControl
         Inherits Label
         Implements BaseControl
-
-        Private _superTip As SuperToolTip
-        Private _controller As ToolTipController
-        Private _allowHtml As Boolean
+        Private _superTip As SuperToolTip, _controller As ToolTipController
         Private _sizeMode As LabelAutoSizeMode
+        Public Property AllowHtmlString As Boolean
+        Public Property ImageAlignToText As ImageAlignToText
         Public ReadOnly Property Appearance As New AppearanceObject()
         Public ReadOnly Property ImageOptions As New ImageOptions()
-        Public Property ImageAlignToText As ImageAlignToText
 
         Public Sub New()
-            AutoSize = True
+            FitSize()
             AddHandler Appearance.Changed, Sub()
-                                                Appearance.ApplyTo(Me)
-                                                If Appearance.Options.UseTextOptions Then TextAlign = Appearance.TextOptions.ToContentAlignment()
+                                                Appearance.ApplyTo(Me, False)
                                                 Invalidate()
                                             End Sub
         End Sub
-
-        ''' <summary>When True, the text is shown without its HTML-like tags (Text keeps them).</summary>
-        Public Property AllowHtmlString As Boolean
-            Get
-                Return _allowHtml
-            End Get
-            Set(value As Boolean)
-                _allowHtml = value : Invalidate()
-            End Set
-        End Property
 
         Public Property AutoSizeMode As LabelAutoSizeMode
             Get
@@ -254,16 +145,8 @@ Namespace DevExpress.XtraEditors
             End Get
             Set(value As LabelAutoSizeMode)
                 _sizeMode = value
-                AutoSize = value = LabelAutoSizeMode.Default OrElse value = LabelAutoSizeMode.Horizontal
-                FitHeight()
+                FitSize()
             End Set
-        End Property
-
-        ''' <summary>The text as shown: without tags when AllowHtmlString is True.</summary>
-        Public ReadOnly Property DisplayText As String
-            Get
-                Return If(_allowHtml, Regex.Replace(If(Text, ""), "<[^>]*>", ""), Text)
-            End Get
         End Property
 
         Public Property SuperTip As SuperToolTip Implements BaseControl.SuperTip
@@ -271,7 +154,8 @@ Namespace DevExpress.XtraEditors
                 Return _superTip
             End Get
             Set(value As SuperToolTip)
-                _superTip = value : ToolTipHelper.Assign(Me, _controller, _controller, value)
+                _superTip = value
+                ToolTips.Assign(Me, _controller, _controller, value)
             End Set
         End Property
 
@@ -280,62 +164,62 @@ Namespace DevExpress.XtraEditors
                 Return _controller
             End Get
             Set(value As ToolTipController)
-                ToolTipHelper.Assign(Me, _controller, value, _superTip)
+                ToolTips.Assign(Me, _controller, value, _superTip)
                 _controller = value
             End Set
         End Property
 
-        Private Function MeasureHeight(width As Integer) As Integer
-            Return TextRenderer.MeasureText(DisplayText, Font, New Size(Math.Max(1, width - Padding.Horizontal), 0), TextFormatFlags.WordBreak).Height + Padding.Vertical
+        Private ReadOnly Property ShownText As String
+            Get
+                Return If(AllowHtmlString, Regex.Replace(If(Text, ""), "<[^>]*>", ""), Text)
+            End Get
+        End Property
+
+        Private Function TextHeight(width As Integer) As Integer
+            Dim wrap As TextFormatFlags = If(Appearance.TextOptions.WordWrap = WordWrap.NoWrap, TextFormatFlags.SingleLine, TextFormatFlags.WordBreak)
+            Return TextRenderer.MeasureText(ShownText, Font, New Size(Math.Max(1, width - Padding.Horizontal), 0), wrap).Height + Padding.Vertical
         End Function
 
-        ' Vertical auto-size: the width comes from the layout, the height from the wrapped text.
-        Private Sub FitHeight()
-            If _sizeMode = LabelAutoSizeMode.Vertical AndAlso Dock <> DockStyle.Fill AndAlso Width > 0 Then Height = MeasureHeight(Width)
+        ' Vertical auto-size: width from the layout, height from the wrapped text. Docked at the top
+        ' or bottom the label sets its height itself; elsewhere layouts ask GetPreferredSize, which
+        ' Mono's do only for AutoSize controls.
+        Private Sub FitSize()
+            Dim topOrBottom As Boolean = Dock = DockStyle.Top OrElse Dock = DockStyle.Bottom
+            AutoSize = _sizeMode = LabelAutoSizeMode.Default OrElse _sizeMode = LabelAutoSizeMode.Horizontal OrElse (_sizeMode = LabelAutoSizeMode.Vertical AndAlso Not topOrBottom)
+            If _sizeMode = LabelAutoSizeMode.Vertical AndAlso topOrBottom AndAlso Width > 0 Then Height = TextHeight(Width)
         End Sub
 
         Public Overrides Function GetPreferredSize(proposedSize As Size) As Size
             If _sizeMode <> LabelAutoSizeMode.Vertical Then Return MyBase.GetPreferredSize(proposedSize)
             Dim w As Integer = If(proposedSize.Width > 0 AndAlso proposedSize.Width < 100000, proposedSize.Width, Width)
-            Return New Size(w, MeasureHeight(w))
+            Return New Size(w, TextHeight(w))
         End Function
 
         Protected Overrides Sub OnTextChanged(e As EventArgs)
             MyBase.OnTextChanged(e)
-            FitHeight()
+            FitSize()
             Invalidate()
         End Sub
 
         Protected Overrides Sub OnSizeChanged(e As EventArgs)
             MyBase.OnSizeChanged(e)
-            FitHeight()
+            FitSize()
         End Sub
 
-        Protected Overrides Sub OnFontChanged(e As EventArgs)
-            MyBase.OnFontChanged(e)
-            FitHeight()
+        Protected Overrides Sub OnDockChanged(e As EventArgs)
+            MyBase.OnDockChanged(e)
+            FitSize()
         End Sub
 
         Protected Overrides Sub OnPaint(e As PaintEventArgs)
-            If Not _allowHtml Then
-                MyBase.OnPaint(e)
-                Return
-            End If
-            Dim flags As TextFormatFlags = TextFormatFlags.WordBreak Or TextFormatFlags.EndEllipsis
-            Select Case TextAlign
-                Case ContentAlignment.TopCenter, ContentAlignment.MiddleCenter, ContentAlignment.BottomCenter
-                    flags = flags Or TextFormatFlags.HorizontalCenter
-                Case ContentAlignment.TopRight, ContentAlignment.MiddleRight, ContentAlignment.BottomRight
-                    flags = flags Or TextFormatFlags.Right
-            End Select
-            Select Case TextAlign
-                Case ContentAlignment.MiddleLeft, ContentAlignment.MiddleCenter, ContentAlignment.MiddleRight
-                    flags = flags Or TextFormatFlags.VerticalCenter
-                Case ContentAlignment.BottomLeft, ContentAlignment.BottomCenter, ContentAlignment.BottomRight
-                    flags = flags Or TextFormatFlags.Bottom
-            End Select
-            Dim area As Rectangle = New Rectangle(Padding.Left, Padding.Top, ClientSize.Width - Padding.Horizontal, ClientSize.Height - Padding.Vertical)
-            TextRenderer.DrawText(e.Graphics, DisplayText, Font, area, If(Enabled, ForeColor, SystemColors.GrayText), flags)
+            Dim t As TextOptions = Appearance.TextOptions
+            Dim flags As TextFormatFlags = TextFormatFlags.EndEllipsis Or If(t.WordWrap = WordWrap.NoWrap, TextFormatFlags.SingleLine, TextFormatFlags.WordBreak)
+            If t.HAlignment = HorzAlignment.Center Then flags = flags Or TextFormatFlags.HorizontalCenter
+            If t.HAlignment = HorzAlignment.Far Then flags = flags Or TextFormatFlags.Right
+            If t.VAlignment = VertAlignment.Center Then flags = flags Or TextFormatFlags.VerticalCenter
+            If t.VAlignment = VertAlignment.Bottom Then flags = flags Or TextFormatFlags.Bottom
+            Dim area As New Rectangle(Padding.Left, Padding.Top, ClientSize.Width - Padding.Horizontal, ClientSize.Height - Padding.Vertical)
+            TextRenderer.DrawText(e.Graphics, ShownText, Font, area, If(Enabled, ForeColor, SystemColors.GrayText), flags)
         End Sub
     End Class
 
@@ -343,13 +227,11 @@ Namespace DevExpress.XtraEditors
     Public Class PanelControl
         Inherits Panel
         Implements ISupportInitialize
-
         Private _border As BorderStyles
         Public ReadOnly Property Appearance As New AppearanceObject()
 
         Public Sub New()
             ResizeRedraw = True
-            DoubleBuffered = True
             AddHandler Appearance.Changed, Sub()
                                                 Appearance.ApplyTo(Me)
                                                 Invalidate()
@@ -361,15 +243,25 @@ Namespace DevExpress.XtraEditors
                 Return _border
             End Get
             Set(value As BorderStyles)
-                _border = value : Invalidate()
+                _border = value
+                PerformLayout()
+                Invalidate()
             End Set
+        End Property
+
+        ''' <summary>Children are laid out inside the border.</summary>
+        Public Overrides ReadOnly Property DisplayRectangle As Rectangle
+            Get
+                Dim r As Rectangle = MyBase.DisplayRectangle
+                If _border <> BorderStyles.NoBorder Then r.Inflate(-1, -1)
+                Return r
+            End Get
         End Property
 
         Protected Overrides Sub OnPaint(e As PaintEventArgs)
             MyBase.OnPaint(e)
             If _border = BorderStyles.NoBorder Then Return
-            Dim color As Color = If(Appearance.Options.UseBorderColor AndAlso Not Appearance.BorderColor.IsEmpty, Appearance.BorderColor, SystemColors.ControlDark)
-            Using pen As New Pen(color)
+            Using pen As New Pen(If(Appearance.Options.UseBorderColor AndAlso Not Appearance.BorderColor.IsEmpty, Appearance.BorderColor, SystemColors.ControlDark))
                 e.Graphics.DrawRectangle(pen, 0, 0, ClientSize.Width - 1, ClientSize.Height - 1)
             End Using
         End Sub
@@ -384,7 +276,6 @@ Namespace DevExpress.XtraEditors
     Public Class GroupControl
         Inherits GroupBox
         Implements ISupportInitialize
-
         Public ReadOnly Property AppearanceCaption As New AppearanceObject()
 
         Public Sub BeginInit() Implements ISupportInitialize.BeginInit
@@ -397,14 +288,12 @@ Namespace DevExpress.XtraEditors
     Public Class SimpleButton
         Inherits Button
         Implements BaseControl
-
-        Private _superTip As SuperToolTip
-        Private _controller As ToolTipController
+        Private _superTip As SuperToolTip, _controller As ToolTipController
         Public ReadOnly Property Appearance As New AppearanceObject()
         Public ReadOnly Property ImageOptions As New ImageOptions()
 
         Public Sub New()
-            AddHandler Appearance.Changed, Sub() Appearance.ApplyTo(Me)
+            AddHandler Appearance.Changed, Sub() Appearance.ApplyTo(Me, False)
         End Sub
 
         Public Property SuperTip As SuperToolTip Implements BaseControl.SuperTip
@@ -412,7 +301,8 @@ Namespace DevExpress.XtraEditors
                 Return _superTip
             End Get
             Set(value As SuperToolTip)
-                _superTip = value : ToolTipHelper.Assign(Me, _controller, _controller, value)
+                _superTip = value
+                ToolTips.Assign(Me, _controller, _controller, value)
             End Set
         End Property
 
@@ -421,12 +311,12 @@ Namespace DevExpress.XtraEditors
                 Return _controller
             End Get
             Set(value As ToolTipController)
-                ToolTipHelper.Assign(Me, _controller, value, _superTip)
+                ToolTips.Assign(Me, _controller, value, _superTip)
                 _controller = value
             End Set
         End Property
 
-        ''' <summary>The size that fits the caption (and the image, when there is one).</summary>
+        ''' <summary>The size that fits the caption, and the image when there is one.</summary>
         Public Function CalcBestSize() As Size
             Dim text As Size = TextRenderer.MeasureText(If(Me.Text, ""), Font)
             Dim image As Size = If(ImageOptions.SvgImage Is Nothing, Size.Empty, If(ImageOptions.SvgImageSize.IsEmpty, New Size(16, 16), ImageOptions.SvgImageSize))
@@ -437,36 +327,25 @@ Namespace DevExpress.XtraEditors
 
     Public Class TextEdit
         Inherits TextBox
-
-        Private ReadOnly _properties As RepositoryItemTextEdit
+        Public ReadOnly Property Properties As RepositoryItemTextEdit
 
         Public Sub New()
-            _properties = CreateProperties()
-            _properties.Changed = AddressOf ApplyProperties
+            Properties = CreateProperties()
+            Properties.Changed = AddressOf ApplyProperties
         End Sub
 
         Friend Overridable Function CreateProperties() As RepositoryItemTextEdit
             Return New RepositoryItemTextEdit()
         End Function
 
-        Public ReadOnly Property Properties As RepositoryItemTextEdit
-            Get
-                Return _properties
-            End Get
-        End Property
-
-        Public Property EditValue As Object
-            Get
-                Return Text
-            End Get
-            Set(value As Object)
-                Text = If(value Is Nothing, "", value.ToString())
-            End Set
-        End Property
-
         Protected Overridable Sub ApplyProperties()
-            [ReadOnly] = _properties.ReadOnly
-            _properties.Appearance.ApplyTo(Me, False)
+            [ReadOnly] = Properties.ReadOnly
+            Properties.Appearance.ApplyTo(Me, False)
+        End Sub
+
+        Protected Overrides Sub OnCreateControl()
+            ApplyProperties()
+            MyBase.OnCreateControl()
         End Sub
     End Class
 
@@ -476,7 +355,6 @@ Namespace DevExpress.XtraEditors
         Public Sub New()
             Multiline = True
             AcceptsReturn = True
-            WordWrap = True
         End Sub
 
         Friend Overrides Function CreateProperties() As RepositoryItemTextEdit
@@ -497,11 +375,9 @@ Namespace DevExpress.XtraEditors
 
     Public Class CheckEdit
         Inherits CheckBox
-
-        Public ReadOnly Property Properties As New RepositoryItemCheckEdit()
+        Public ReadOnly Property Properties As New RepositoryItemCheckEdit() With {.Changed = Sub() Text = Properties.Caption}
 
         Public Sub New()
-            Properties.Changed = Sub() Text = Properties.Caption
             AutoSize = True
         End Sub
 
@@ -510,14 +386,18 @@ Namespace DevExpress.XtraEditors
                 Return Checked
             End Get
             Set(value As Object)
-                Checked = value IsNot Nothing AndAlso Not TypeOf value Is DBNull AndAlso CBool(value)
+                Checked = TypeOf value Is Boolean AndAlso CBool(value)
             End Set
         End Property
+
+        Protected Overrides Sub OnCreateControl()
+            Text = Properties.Caption
+            MyBase.OnCreateControl()
+        End Sub
     End Class
 
     Public Class SpinEdit
         Inherits NumericUpDown
-
         Public ReadOnly Property Properties As New RepositoryItemSpinEdit()
 
         Public Sub New()
@@ -527,15 +407,11 @@ Namespace DevExpress.XtraEditors
 
         ' MinValue = MaxValue = 0 means no limits.
         Private Sub ApplyProperties()
-            Dim p = Properties
-            Dim unlimited As Boolean = p.MinValue = 0D AndAlso p.MaxValue = 0D
-            Dim lo As Decimal = If(unlimited, Decimal.MinValue, p.MinValue)
-            Dim hi As Decimal = If(unlimited, Decimal.MaxValue, Math.Max(p.MinValue, p.MaxValue))
+            Dim unlimited As Boolean = Properties.MinValue = 0D AndAlso Properties.MaxValue = 0D
             Maximum = Decimal.MaxValue
-            Minimum = lo
-            Maximum = hi
-            DecimalPlaces = If(p.IsFloatValue, 2, 0)
-            [ReadOnly] = p.ReadOnly
+            Minimum = If(unlimited, Decimal.MinValue, Properties.MinValue)
+            Maximum = If(unlimited, Decimal.MaxValue, Math.Max(Properties.MinValue, Properties.MaxValue))
+            DecimalPlaces = If(Properties.IsFloatValue, 2, 0)
         End Sub
 
         Public Property EditValue As Object
@@ -543,15 +419,13 @@ Namespace DevExpress.XtraEditors
                 Return Value
             End Get
             Set(value As Object)
-                Dim d As Decimal = If(value Is Nothing, 0D, CDec(value))
-                Me.Value = Math.Min(Maximum, Math.Max(Minimum, d))
+                Me.Value = Math.Min(Maximum, Math.Max(Minimum, If(value Is Nothing, 0D, CDec(value))))
             End Set
         End Property
     End Class
 
     Public Class ComboBoxEdit
         Inherits ComboBox
-
         Private _editValue As Object
         Public ReadOnly Property Properties As New RepositoryItemComboBox()
 
@@ -563,13 +437,11 @@ Namespace DevExpress.XtraEditors
             DropDownStyle = If(Properties.TextEditStyle = TextEditStyles.Standard, ComboBoxStyle.DropDown, ComboBoxStyle.DropDownList)
             Dim keep As Object = EditValue
             Items.Clear()
-            For Each item In Properties.Items
-                Items.Add(item)
-            Next
+            Items.AddRange(Properties.Items.ToArray())
             EditValue = keep
         End Sub
 
-        ''' <summary>The chosen entry (or the typed text, or the value set before the entries existed).</summary>
+        ''' <summary>The chosen entry (or the typed text, or the value set before the entries were there).</summary>
         Public Property EditValue As Object
             Get
                 If SelectedIndex >= 0 Then Return SelectedItem
@@ -579,19 +451,14 @@ Namespace DevExpress.XtraEditors
             Set(value As Object)
                 _editValue = value
                 Dim index As Integer = If(value Is Nothing, -1, Items.IndexOf(value))
-                If index >= 0 OrElse DropDownStyle = ComboBoxStyle.DropDownList Then
-                    SelectedIndex = index
-                Else
-                    Text = value.ToString()
-                End If
+                If index >= 0 OrElse DropDownStyle = ComboBoxStyle.DropDownList Then SelectedIndex = index Else Text = value.ToString()
             End Set
         End Property
     End Class
 
-    ''' <summary>The dialog XtraMessageBox shows: the text in a label, one SimpleButton per answer.</summary>
+    ''' <summary>The dialog of XtraMessageBox: the text in a LabelControl, one SimpleButton per answer (with its DialogResult); the icon is not shown.</summary>
     Public Class XtraMessageBoxForm
         Inherits XtraForm
-
         Private ReadOnly _buttons As New List(Of SimpleButton)()
 
         Public ReadOnly Property Buttons As IReadOnlyList(Of SimpleButton)
@@ -600,75 +467,37 @@ Namespace DevExpress.XtraEditors
             End Get
         End Property
 
-        Public ReadOnly Property MessageLabel As LabelControl
-
         Public Sub New(text As String, caption As String, buttons As MessageBoxButtons, icon As MessageBoxIcon, defaultButton As MessageBoxDefaultButton)
-            Me.Text = If(caption, "")
+            Me.Text = caption
             FormBorderStyle = FormBorderStyle.FixedDialog
             MaximizeBox = False
             MinimizeBox = False
             ShowInTaskbar = False
             StartPosition = FormStartPosition.CenterParent
-
-            Dim left As Integer = 16
-            Dim sysIcon As Icon = Nothing
-            Select Case icon
-                Case MessageBoxIcon.Error : sysIcon = SystemIcons.Error
-                Case MessageBoxIcon.Warning : sysIcon = SystemIcons.Warning
-                Case MessageBoxIcon.Information : sysIcon = SystemIcons.Information
-                Case MessageBoxIcon.Question : sysIcon = SystemIcons.Question
-            End Select
-            If sysIcon IsNot Nothing Then
-                Controls.Add(New PictureBox With {.Image = sysIcon.ToBitmap(), .SizeMode = PictureBoxSizeMode.AutoSize, .Location = New Point(16, 16)})
-                left = 16 + 32 + 12
-            End If
-
-            Dim textSize As Size = TextRenderer.MeasureText(If(text, ""), Font, New Size(460, 0), TextFormatFlags.WordBreak)
-            MessageLabel = New LabelControl With {.Name = "lblMessage", .Text = If(text, ""), .AutoSizeMode = LabelAutoSizeMode.None, .Location = New Point(left, 18),
-                                           .Size = New Size(textSize.Width + 8, textSize.Height + 4)}
-            Controls.Add(MessageLabel)
-
-            Dim answers As DialogResult()
+            Dim label As New LabelControl With {.Text = text, .AutoSizeMode = LabelAutoSizeMode.None, .Location = New Point(16, 18)}
+            label.Size = TextRenderer.MeasureText(If(text, ""), Font, New Size(460, 0), TextFormatFlags.WordBreak) + New Size(8, 4)
+            Controls.Add(label)
+            Dim answers As DialogResult() = {DialogResult.OK}
             Select Case buttons
                 Case MessageBoxButtons.OKCancel : answers = {DialogResult.OK, DialogResult.Cancel}
                 Case MessageBoxButtons.AbortRetryIgnore : answers = {DialogResult.Abort, DialogResult.Retry, DialogResult.Ignore}
                 Case MessageBoxButtons.YesNoCancel : answers = {DialogResult.Yes, DialogResult.No, DialogResult.Cancel}
                 Case MessageBoxButtons.YesNo : answers = {DialogResult.Yes, DialogResult.No}
                 Case MessageBoxButtons.RetryCancel : answers = {DialogResult.Retry, DialogResult.Cancel}
-                Case Else : answers = {DialogResult.OK}
             End Select
-
-            Dim top As Integer = Math.Max(MessageLabel.Bottom, If(sysIcon IsNot Nothing, 48, 0)) + 16
-            Dim buttonsWidth As Integer = answers.Length * 96 - 8
-            Dim width As Integer = Math.Max(MessageLabel.Right + 16, buttonsWidth + 32)
-            Dim x As Integer = width - 16 - buttonsWidth
-            For Each answer In answers
-                Dim button As New SimpleButton With {.Text = AnswerText(answer), .DialogResult = answer, .Size = New Size(88, 28), .Location = New Point(x, top)}
-                _buttons.Add(button)
-                Controls.Add(button)
-                x += 96
+            Dim top As Integer = label.Bottom + 16
+            Dim width As Integer = Math.Max(label.Right + 16, answers.Length * 96 + 24)
+            Dim names As String() = {"OK", "キャンセル", "中止(&A)", "再試行(&R)", "無視(&I)", "はい(&Y)", "いいえ(&N)"}
+            For i As Integer = 0 To answers.Length - 1
+                _buttons.Add(New SimpleButton With {.Text = names(answers(i) - 1), .DialogResult = answers(i), .Size = New Size(88, 28), .Location = New Point(width - 16 - (answers.Length - i) * 96 + 8, top)})
             Next
-            ClientSize = New Size(width, top + 28 + 14)
-
-            Dim defaultIndex As Integer = If(defaultButton = MessageBoxDefaultButton.Button3, 2, If(defaultButton = MessageBoxDefaultButton.Button2, 1, 0))
-            AcceptButton = _buttons(Math.Min(defaultIndex, _buttons.Count - 1))
-            ActiveControl = _buttons(Math.Min(defaultIndex, _buttons.Count - 1))
-            Dim cancel = _buttons.Find(Function(b) b.DialogResult = DialogResult.Cancel)
-            If cancel Is Nothing AndAlso _buttons.Count = 1 Then cancel = _buttons(0)
-            CancelButton = cancel
+            Controls.AddRange(_buttons.ToArray())
+            ClientSize = New Size(width, top + 42)
+            Dim first As SimpleButton = _buttons(Math.Min(CInt(defaultButton) \ 256, _buttons.Count - 1))
+            AcceptButton = first
+            ActiveControl = first
+            CancelButton = If(_buttons.Find(Function(b) b.DialogResult = DialogResult.Cancel), If(_buttons.Count = 1, _buttons(0), Nothing))
         End Sub
-
-        Private Shared Function AnswerText(answer As DialogResult) As String
-            Select Case answer
-                Case DialogResult.Cancel : Return "キャンセル"
-                Case DialogResult.Yes : Return "はい(&Y)"
-                Case DialogResult.No : Return "いいえ(&N)"
-                Case DialogResult.Abort : Return "中止(&A)"
-                Case DialogResult.Retry : Return "再試行(&R)"
-                Case DialogResult.Ignore : Return "無視(&I)"
-                Case Else : Return "OK"
-            End Select
-        End Function
     End Class
 
     Public NotInheritable Class XtraMessageBox
@@ -679,16 +508,13 @@ Namespace DevExpress.XtraEditors
             Return Show(owner, text, caption, buttons, icon, MessageBoxDefaultButton.Button1)
         End Function
 
+        ''' <summary>Shows an XtraMessageBoxForm modally and returns the answer.</summary>
         Public Shared Function Show(owner As IWin32Window, text As String, caption As String, buttons As MessageBoxButtons, icon As MessageBoxIcon, defaultButton As MessageBoxDefaultButton) As DialogResult
             Using form As New XtraMessageBoxForm(text, caption, buttons, icon, defaultButton)
-                Dim ownerForm As Form = TryCast(owner, Form)
-                If ownerForm Is Nothing OrElse Not ownerForm.Visible Then
-                    form.StartPosition = FormStartPosition.CenterScreen
-                    Return form.ShowDialog()
-                End If
-                Return form.ShowDialog(owner)
+                If TypeOf owner Is Form AndAlso DirectCast(owner, Form).Visible Then Return form.ShowDialog(owner)
+                form.StartPosition = FormStartPosition.CenterScreen
+                Return form.ShowDialog()
             End Using
         End Function
     End Class
-
 End Namespace

@@ -1,33 +1,20 @@
-' Stand-in for the DevExpress WinForms suite, which no package registry serves: DevExpress.XtraTab, on a plain WinForms TabControl.
+' Stand-in for the DevExpress WinForms suite, which no package registry serves: DevExpress.XtraTab on a plain WinForms TabControl.
 Imports System.ComponentModel
 
 Namespace DevExpress.XtraTab
-
     Public Class XtraTabControl
         Inherits TabControl
         Implements ISupportInitialize
 
-        Private _pending As XtraTabPage
-
-        ''' <summary>The selected page (a page not added yet is selected once it is added).</summary>
+        ''' <summary>The selected page (setting a page not added yet leaves the selection as it is).</summary>
         Public Property SelectedTabPage As XtraTabPage
             Get
                 Return TryCast(SelectedTab, XtraTabPage)
             End Get
             Set(value As XtraTabPage)
-                If value IsNot Nothing AndAlso TabPages.Contains(value) Then
-                    SelectedTab = value
-                    _pending = Nothing
-                Else
-                    _pending = value
-                End If
+                If TabPages.Contains(value) Then SelectedTab = value
             End Set
         End Property
-
-        Protected Overrides Sub OnControlAdded(e As ControlEventArgs)
-            MyBase.OnControlAdded(e)
-            If _pending IsNot Nothing AndAlso e.Control Is _pending Then SelectedTabPage = _pending
-        End Sub
 
         Public Sub BeginInit() Implements ISupportInitialize.BeginInit
         End Sub
@@ -39,5 +26,4 @@ Namespace DevExpress.XtraTab
     Public Class XtraTabPage
         Inherits TabPage
     End Class
-
 End Namespace
