@@ -94,7 +94,12 @@ Public Class SettingsHistoryTrayTests
 
             AppSession.ClickAt(f.gridHistory, AppSession.CellCenter(f.gridHistory, 3, 2), MouseButtons.Right)
             AppSession.WaitUntil(Function() f.popupHistoryMenu.ContextMenuStrip IsNot Nothing AndAlso f.popupHistoryMenu.ContextMenuStrip.Visible)
-            AppSession.OnUi(Sub() f.popupHistoryMenu.ContextMenuStrip.Items.OfType(Of ToolStripMenuItem)().First(Function(i) i.Tag Is f.bbiHistCopyUrl).PerformClick())
+            AppSession.OnUi(Sub() f.popupHistoryMenu.ContextMenuStrip.Items.OfType(Of ToolStripMenuItem)().First(Function(i) i.Tag Is f.bbiHistFocusSite).PerformClick())
+            AppSession.OnUi(Sub()
+                                Assert.Same(f.tpSites, f.tabMainViews.SelectedTabPage)
+                                Assert.Equal(0, f.gvSites.FocusedRowHandle)
+                                f.bbiHistCopyUrl.PerformClick()
+                            End Sub)
             Assert.Equal("https://two.example/", AppSession.OnUi(Function() Clipboard.GetText()))
 
             AppSession.OnUi(Sub()
@@ -154,6 +159,8 @@ Public Class SettingsHistoryTrayTests
             AppSession.Post(Sub() session.Form.bbiOpenManual.PerformClick())
             Assert.Contains("ブラウザを起動できませんでした", AppSession.AnswerMessageBox(DialogResult.OK))
             AppSession.OnUi(Sub() session.Form.gvSites.FocusedRowHandle = 0)
+            AppSession.Post(Sub() session.Form.bbiOpenInBrowser.PerformClick())
+            Assert.Contains("ブラウザを起動できませんでした", AppSession.AnswerMessageBox(DialogResult.OK))
             AppSession.OnUi(Sub() session.Form.bbiCopyUrl.PerformClick())
             Assert.Equal("https://two.example/", AppSession.OnUi(Function() Clipboard.GetText()))
         End Using
