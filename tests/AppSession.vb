@@ -94,6 +94,9 @@ Public NotInheritable Class AppSession
                       found = Application.OpenForms.OfType(Of TForm)().LastOrDefault(Function(f) f.Visible)
                       Return found IsNot Nothing
                   End Function, timeoutSeconds)
+        ' Mono's ShowDialog makes the form visible a moment before its modal loop runs; a click
+        ' in that moment is lost.
+        Thread.Sleep(300)
         Return found
     End Function
 
@@ -131,6 +134,15 @@ Public NotInheritable Class AppSession
         Dim screen As Point = OnUi(Function() target.PointToScreen(point))
         Dim buttonNumber As Integer = If(button = MouseButtons.Right, 3, 1)
         Using xdotool As Process = Process.Start(New ProcessStartInfo("xdotool", $"mousemove --sync {screen.X} {screen.Y} click --repeat {clicks} --delay 80 {buttonNumber}") With {.UseShellExecute = False})
+            xdotool.WaitForExit()
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Presses keys on the real X keyboard (xdotool), e.g. "F2" or "ctrl+n".
+    ''' </summary>
+    Public Shared Sub PressKey(keys As String)
+        Using xdotool As Process = Process.Start(New ProcessStartInfo("xdotool", "key " & keys) With {.UseShellExecute = False})
             xdotool.WaitForExit()
         End Using
     End Sub

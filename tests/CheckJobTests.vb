@@ -79,7 +79,7 @@ Public Class CheckJobTests
             server.SetPage("/slow", Page, delayMs:=15000)
             Dim sites = {StartJobTests.SavedSite("fast", server.Url, OverallHealthStatus.Unchecked),
                          StartJobTests.SavedSite("slow", server.Url & "slow", OverallHealthStatus.Unchecked)}
-            Using session As New AppSession(New MonitorSettings() With {.MaxConcurrency = 1, .TimeoutSeconds = 60}, sites)
+            Using session As New AppSession(New MonitorSettings() With {.MaxConcurrency = 2, .TimeoutSeconds = 60}, sites)
                 Dim f = session.Form
                 AppSession.OnUi(Sub() f.bbiCheckAll.PerformClick())
                 AppSession.WaitUntil(Function() DirectCast(f.gvSites.GetRow(0), MonitoredSite).LastCheckedAt.HasValue AndAlso f.bbiCancelCheck.Enabled)

@@ -43,7 +43,8 @@ Public Class SiteJobTests
     <Fact>
     Public Sub AddSite_RefusesEmptyDuplicateAndBadRegex_ThenSavesTheNormalizedSite()
         Using session As New AppSession(sites:={StartJobTests.SavedSite("Existing", "https://dup.example/", OverallHealthStatus.Unchecked)})
-            AppSession.Post(Sub() session.Form.bbiAddSite.PerformClick())
+            AppSession.ClickAt(session.Form.gridSites, AppSession.CellCenter(session.Form.gridSites, 3, 0))
+            AppSession.PressKey("ctrl+n")
             Dim dialog = AppSession.WaitForForm(Of SiteEditDialog)()
 
             AppSession.Post(Sub() dialog.btnOk.PerformClick())
@@ -75,18 +76,19 @@ Public Class SiteJobTests
     <Fact>
     Public Sub EditSite_UrlChangeResetsTheBaseline_ExcludeChangeAsksFirst()
         Using session As New AppSession(sites:={CheckedSite("one", tampered:=False), CheckedSite("two", tampered:=False)})
-            SelectOnly(session, 0)
-            AppSession.Post(Sub() session.Form.bbiEditSite.PerformClick())
+            AppSession.ClickAt(session.Form.gridSites, AppSession.CellCenter(session.Form.gridSites, 3, 0))
+            AppSession.PressKey("F2")
             Dim dialog = AppSession.WaitForForm(Of SiteEditDialog)()
             AppSession.OnUi(Sub()
                                 dialog.txtUrl.Text = "https://one-renamed.example/"
                                 dialog.btnOk.PerformClick()
                             End Sub)
+            AppSession.WaitUntil(Function() DirectCast(session.Form.gvSites.GetRow(0), MonitoredSite).Url = "https://one-renamed.example/")
             Dim first = SiteAt(session, 0)
-            Assert.Equal("https://one-renamed.example/", first.Url)
             Assert.False(first.HasBaseline)
             Assert.Equal(OverallHealthStatus.Unchecked, first.OverallStatus)
 
+            ' After a modal dialog closes, Mono with no window manager gives no form the keyboard again, so the ribbon is clicked.
             SelectOnly(session, 1)
             AppSession.Post(Sub() session.Form.bbiEditSite.PerformClick())
             dialog = AppSession.WaitForForm(Of SiteEditDialog)()
