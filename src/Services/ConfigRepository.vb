@@ -46,13 +46,13 @@ Namespace Services
             SaveJson(SitesFileName, sites.ToList())
         End Sub
 
-        ''' <summary>
-        ''' 履歴は新しい順に保持されている前提で、先頭から maxEntries 件だけを書き込む。
-        ''' </summary>
         Public Function LoadHistory() As List(Of MonitorHistoryEntry)
             Return If(LoadJson(Of List(Of MonitorHistoryEntry))(HistoryFileName, "監視履歴ログ"), New List(Of MonitorHistoryEntry)())
         End Function
 
+        ''' <summary>
+        ''' 履歴は新しい順に保持されている前提で、先頭から maxEntries 件だけを書き込む。
+        ''' </summary>
         Public Sub SaveHistory(history As IEnumerable(Of MonitorHistoryEntry), maxEntries As Integer)
             SaveJson(HistoryFileName, history.Take(maxEntries).ToList())
         End Sub
