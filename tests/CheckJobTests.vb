@@ -83,7 +83,7 @@ Public Class CheckJobTests
                 Dim f = session.Form
                 AppSession.OnUi(Sub() f.bbiCheckAll.PerformClick())
                 AppSession.WaitUntil(Function() DirectCast(f.gvSites.GetRow(0), MonitoredSite).LastCheckedAt.HasValue AndAlso f.bbiCancelCheck.Enabled)
-                Assert.False(AppSession.OnUi(Function() f.bbiAddSite.Enabled AndAlso f.bbiDeleteSite.Enabled))
+                Assert.False(AppSession.OnUi(Function() f.bbiDeleteSite.Enabled OrElse f.bbiEditSite.Enabled OrElse f.bbiCheckAll.Enabled))
                 AppSession.OnUi(Sub() f.bbiCancelCheck.PerformClick())
                 AppSession.WaitUntil(Function() f.bbiCheckAll.Enabled, 10)
                 Assert.Equal(1, AppSession.OnUi(Function() f.gvHistory.DataRowCount))
