@@ -9,10 +9,6 @@ Public Class CheckJobTests
 
     Private Const Page As String = "<html><head><title>Shop</title></head><body><h1>Welcome</h1><script src=""/app.js""></script></body></html>"
 
-    Private Shared Function SiteAt(session As AppSession, row As Integer) As MonitoredSite
-        Return AppSession.OnUi(Function() DirectCast(session.Form.gvSites.GetRow(row), MonitoredSite))
-    End Function
-
     Private Shared Sub ClickAndWaitForHistory(session As AppSession, item As DevExpress.XtraBars.BarItem, historyRows As Integer)
         AppSession.OnUi(Sub() item.PerformClick())
         AppSession.WaitUntil(Function() session.Form.gvHistory.DataRowCount = historyRows AndAlso Not session.Form.bbiCancelCheck.Enabled, 60)
@@ -28,21 +24,21 @@ Public Class CheckJobTests
                          StartJobTests.SavedSite("closed", LocalWebServer.ClosedPortUrl(), OverallHealthStatus.Unchecked)}
             Using session As New AppSession(sites:=sites)
                 ClickAndWaitForHistory(session, session.Form.bbiCheckAll, 3)
-                Dim shop = SiteAt(session, 0)
+                Dim shop = SiteJobTests.SiteAt(session, 0)
                 Assert.Equal(OverallHealthStatus.Healthy, shop.OverallStatus)
                 Assert.True(shop.HasBaseline)
                 Assert.Equal("初回基準作成", shop.TamperStatusDisplay)
-                Assert.Equal(HttpStatusCategory.ServerError, SiteAt(session, 1).LastHttpCategory)
-                Assert.Equal(OverallHealthStatus.Critical, SiteAt(session, 1).OverallStatus)
-                Assert.Equal("接続エラー", SiteAt(session, 2).HttpDisplay)
-                Assert.Equal(OverallHealthStatus.Critical, SiteAt(session, 2).OverallStatus)
+                Assert.Equal(HttpStatusCategory.ServerError, SiteJobTests.SiteAt(session, 1).LastHttpCategory)
+                Assert.Equal(OverallHealthStatus.Critical, SiteJobTests.SiteAt(session, 1).OverallStatus)
+                Assert.Equal("接続エラー", SiteJobTests.SiteAt(session, 2).HttpDisplay)
+                Assert.Equal(OverallHealthStatus.Critical, SiteJobTests.SiteAt(session, 2).OverallStatus)
                 Assert.Contains(">2件<", AppSession.OnUi(Function() session.Form.lblPillCritical.Text))
                 Assert.Contains("手動チェック", session.ReadFile("history.json"))
                 Assert.Contains(shop.BaselineBodyHash, session.ReadFile("sites.json"))
 
                 server.SetPage("/", Page.Replace("<h1>Welcome</h1>", "<h1>Hacked</h1>"))
                 ClickAndWaitForHistory(session, session.Form.bbiCheckAll, 6)
-                shop = SiteAt(session, 0)
+                shop = SiteJobTests.SiteAt(session, 0)
                 Assert.Equal(OverallHealthStatus.Critical, shop.OverallStatus)
                 Assert.Equal("改ざん検知", shop.OverallStatusLabel)
                 Assert.True(shop.LastTamperResult.BodyChanged)
@@ -59,14 +55,10 @@ Public Class CheckJobTests
             Dim sites = {StartJobTests.SavedSite("a", server.Url, OverallHealthStatus.Unchecked),
                          StartJobTests.SavedSite("b", server.Url & "b", OverallHealthStatus.Unchecked)}
             Using session As New AppSession(sites:=sites)
-                AppSession.OnUi(Sub()
-                                    session.Form.gvSites.ClearSelection()
-                                    session.Form.gvSites.FocusedRowHandle = 1
-                                    session.Form.gvSites.SelectRow(1)
-                                End Sub)
+                SiteJobTests.SelectOnly(session, 1)
                 ClickAndWaitForHistory(session, session.Form.bbiCheckSelected, 1)
-                Assert.False(SiteAt(session, 0).LastCheckedAt.HasValue)
-                Assert.Equal(OverallHealthStatus.Healthy, SiteAt(session, 1).OverallStatus)
+                Assert.False(SiteJobTests.SiteAt(session, 0).LastCheckedAt.HasValue)
+                Assert.Equal(OverallHealthStatus.Healthy, SiteJobTests.SiteAt(session, 1).OverallStatus)
                 Assert.Equal("手動チェック(選択)", AppSession.OnUi(Function() DirectCast(session.Form.gvHistory.GetRow(0), MonitorHistoryEntry).EventType))
             End Using
         End Using
@@ -87,7 +79,7 @@ Public Class CheckJobTests
                 AppSession.OnUi(Sub() f.bbiCancelCheck.PerformClick())
                 AppSession.WaitUntil(Function() f.bbiCheckAll.Enabled, 10)
                 Assert.Equal(1, AppSession.OnUi(Function() f.gvHistory.DataRowCount))
-                Assert.False(SiteAt(session, 1).LastCheckedAt.HasValue)
+                Assert.False(SiteJobTests.SiteAt(session, 1).LastCheckedAt.HasValue)
                 Assert.Contains("停止しました（完了 1/2 件）", AppSession.OnUi(Function() f.bsiStatusMessage.Caption))
             End Using
         End Using
@@ -105,7 +97,7 @@ Public Class CheckJobTests
                                 End Sub)
                 AppSession.WaitUntil(Function() f.gvHistory.DataRowCount = 1, 30)
                 Assert.Equal("定期巡回", AppSession.OnUi(Function() DirectCast(f.gvHistory.GetRow(0), MonitorHistoryEntry).EventType))
-                Assert.Equal(OverallHealthStatus.Healthy, SiteAt(session, 0).OverallStatus)
+                Assert.Equal(OverallHealthStatus.Healthy, SiteJobTests.SiteAt(session, 0).OverallStatus)
                 Dim nextRun = DirectCast(GetType(MainForm).GetField("_nextScheduledRunAt", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(f), Date?)
                 Assert.True(nextRun.Value > Date.Now.AddMinutes(50))
             End Using
@@ -124,11 +116,11 @@ Public Class CheckJobTests
                              StartJobTests.SavedSite("expiring", expiring.Url, OverallHealthStatus.Unchecked)}
                 Using session As New AppSession(New MonitorSettings() With {.SslWarningDays = 30}, sites)
                     ClickAndWaitForHistory(session, session.Form.bbiCheckAll, 2)
-                    Assert.Equal(SslStatus.Expired, SiteAt(session, 0).LastSslResult.Status)
-                    Assert.Equal(OverallHealthStatus.Critical, SiteAt(session, 0).OverallStatus)
-                    Assert.Equal(SslStatus.ExpiringSoon, SiteAt(session, 1).LastSslResult.Status)
-                    Assert.Equal(OverallHealthStatus.Warning, SiteAt(session, 1).OverallStatus)
-                    Assert.StartsWith("残り ", SiteAt(session, 1).SslDaysRemainingDisplay)
+                    Assert.Equal(SslStatus.Expired, SiteJobTests.SiteAt(session, 0).LastSslResult.Status)
+                    Assert.Equal(OverallHealthStatus.Critical, SiteJobTests.SiteAt(session, 0).OverallStatus)
+                    Assert.Equal(SslStatus.ExpiringSoon, SiteJobTests.SiteAt(session, 1).LastSslResult.Status)
+                    Assert.Equal(OverallHealthStatus.Warning, SiteJobTests.SiteAt(session, 1).OverallStatus)
+                    Assert.StartsWith("残り ", SiteJobTests.SiteAt(session, 1).SslDaysRemainingDisplay)
                 End Using
             End Using
         End Using

@@ -26,11 +26,11 @@ Public Class SiteJobTests
         Return site
     End Function
 
-    Private Shared Function SiteAt(session As AppSession, row As Integer) As MonitoredSite
+    Friend Shared Function SiteAt(session As AppSession, row As Integer) As MonitoredSite
         Return AppSession.OnUi(Function() DirectCast(session.Form.gvSites.GetRow(row), MonitoredSite))
     End Function
 
-    Private Shared Sub SelectOnly(session As AppSession, ParamArray rows As Integer())
+    Friend Shared Sub SelectOnly(session As AppSession, ParamArray rows As Integer())
         AppSession.OnUi(Sub()
                             session.Form.gvSites.ClearSelection()
                             session.Form.gvSites.FocusedRowHandle = rows(0)
