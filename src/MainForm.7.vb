@@ -141,10 +141,17 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub ShowFromTray()
-        Show()
-        If WindowState = FormWindowState.Minimized Then
-            WindowState = FormWindowState.Normal
-        End If
+        ' 最小化のまま再表示する間の Resize で、再びトレイへ格納しないようにする
+        Dim oldLoading As Boolean = _isLoadingUi
+        _isLoadingUi = True
+        Try
+            Show()
+            If WindowState = FormWindowState.Minimized Then
+                WindowState = FormWindowState.Normal
+            End If
+        Finally
+            _isLoadingUi = oldLoading
+        End Try
         Activate()
     End Sub
 

@@ -148,6 +148,24 @@ Public NotInheritable Class AppSession
     End Sub
 
     ''' <summary>
+    ''' Marks a form's window minimized as a window manager does (_NET_WM_STATE_HIDDEN on its frame
+    ''' window, set with xprop), since a bare Xvfb has no window manager to minimize it.
+    ''' </summary>
+    Public Shared Sub MarkMinimized(target As Form)
+        Dim handle As Long = OnUi(Function() target.Handle.ToInt64())
+        Dim tree As String
+        Using xwininfo As Process = Process.Start(New ProcessStartInfo("xwininfo", $"-tree -id {handle}") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+            tree = xwininfo.StandardOutput.ReadToEnd()
+            xwininfo.WaitForExit()
+        End Using
+        Dim frame As String = Text.RegularExpressions.Regex.Match(tree, "Parent window id: (0x[0-9a-f]+)").Groups(1).Value
+        Using xprop As Process = Process.Start(New ProcessStartInfo("xprop", $"-id {frame} -f _NET_WM_STATE 32a -set _NET_WM_STATE _NET_WM_STATE_HIDDEN") With {.UseShellExecute = False})
+            xprop.WaitForExit()
+        End Using
+        WaitUntil(Function() target.WindowState = FormWindowState.Minimized)
+    End Sub
+
+    ''' <summary>
     ''' The centre of a grid cell, in the grid control's client coordinates.
     ''' </summary>
     Public Shared Function CellCenter(grid As DataGridView, column As Integer, row As Integer) As Point

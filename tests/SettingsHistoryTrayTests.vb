@@ -116,6 +116,8 @@ Public Class SettingsHistoryTrayTests
     Public Sub Tray_HideShowCloseToTrayToggleScheduleAndExit()
         Using session As New AppSession(New MonitorSettings() With {.CloseToTray = True, .MinimizeToTray = True})
             Dim f = session.Form
+            ' Minimized to the tray, then shown again: the window stays on screen.
+            AppSession.MarkMinimized(f)
             AppSession.OnUi(Sub() f.bbiHideToTray.PerformClick())
             Assert.False(AppSession.OnUi(Function() f.Visible))
             AppSession.OnUi(Sub() f.tsmiTrayShow.PerformClick())
