@@ -104,8 +104,12 @@ Public Class SiteJobTests
     <Fact>
     Public Sub DeleteSites_AsksFirstAndRemovesOnlyOnYes()
         Using session As New AppSession(sites:={CheckedSite("a", False), CheckedSite("b", False), CheckedSite("c", False)})
+            Dim f = session.Form
             SelectOnly(session, 0, 2)
-            AppSession.Post(Sub() session.Form.bbiDeleteSite.PerformClick())
+            ' A right click on one of the selected rows keeps both for the popup's 削除.
+            AppSession.ClickAt(f.gridSites, AppSession.CellCenter(f.gridSites, 2, 2), MouseButtons.Right)
+            AppSession.WaitUntil(Function() f.popupSitesMenu.ContextMenuStrip IsNot Nothing AndAlso f.popupSitesMenu.ContextMenuStrip.Visible)
+            AppSession.Post(Sub() f.popupSitesMenu.ContextMenuStrip.Items.OfType(Of ToolStripMenuItem)().First(Function(i) i.Tag Is f.bbiDeleteSite).PerformClick())
             Assert.Contains("2 件", AppSession.AnswerMessageBox(DialogResult.No))
             Assert.Equal(3, AppSession.OnUi(Function() session.Form.gvSites.DataRowCount))
 

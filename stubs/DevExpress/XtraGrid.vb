@@ -236,6 +236,14 @@ Namespace DevExpress.XtraGrid
             InvalidateRow(e.RowIndex)
         End Sub
 
+        ' A right press on a selected row keeps the selection, as DevExpress's grid does (the
+        ' DataGridView would select that row alone); the program's MouseUp then shows its menu.
+        Protected Overrides Sub OnMouseDown(e As MouseEventArgs)
+            Dim rowIndex As Integer = HitTest(e.X, e.Y).RowIndex
+            If e.Button = MouseButtons.Right AndAlso rowIndex >= 0 AndAlso Rows(rowIndex).Selected Then Return
+            MyBase.OnMouseDown(e)
+        End Sub
+
         Protected Overrides Sub OnDoubleClick(e As EventArgs)
             MyBase.OnDoubleClick(e)
             View?.RaiseDoubleClick(e)
