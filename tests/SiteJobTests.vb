@@ -46,6 +46,7 @@ Public Class SiteJobTests
             AppSession.ClickAt(session.Form.gridSites, AppSession.CellCenter(session.Form.gridSites, 3, 0))
             AppSession.PressKey("ctrl+n")
             Dim dialog = AppSession.WaitForForm(Of SiteEditDialog)()
+            AppSession.OnUi(Sub() Assert.Equal(dialog.pnlHeader.ClientSize.Width - dialog.pnlHeader.Padding.Horizontal, dialog.lblDialogTitle.Width))
 
             AppSession.Post(Sub() dialog.btnOk.PerformClick())
             Assert.Contains("URLを入力してください", AppSession.AnswerMessageBox(DialogResult.OK))

@@ -181,11 +181,13 @@ Namespace DevExpress.XtraEditors
         End Function
 
         ' Vertical auto-size: width from the layout, height from the wrapped text. Docked at the top
-        ' or bottom the label sets its height itself; elsewhere layouts ask GetPreferredSize, which
-        ' Mono's do only for AutoSize controls.
+        ' or bottom the label sets its height itself, and filling a container other than a table cell
+        ' it takes both from the container; elsewhere layouts ask GetPreferredSize, which Mono's do
+        ' only for AutoSize controls.
         Private Sub FitSize()
             Dim topOrBottom As Boolean = Dock = DockStyle.Top OrElse Dock = DockStyle.Bottom
-            AutoSize = _sizeMode = LabelAutoSizeMode.Default OrElse _sizeMode = LabelAutoSizeMode.Horizontal OrElse (_sizeMode = LabelAutoSizeMode.Vertical AndAlso Not topOrBottom)
+            Dim filling As Boolean = Dock = DockStyle.Fill AndAlso Not TypeOf Parent Is TableLayoutPanel
+            AutoSize = _sizeMode = LabelAutoSizeMode.Default OrElse _sizeMode = LabelAutoSizeMode.Horizontal OrElse (_sizeMode = LabelAutoSizeMode.Vertical AndAlso Not topOrBottom AndAlso Not filling)
             If _sizeMode = LabelAutoSizeMode.Vertical AndAlso topOrBottom AndAlso Width > 0 Then Height = TextHeight(Width)
         End Sub
 
@@ -208,6 +210,11 @@ Namespace DevExpress.XtraEditors
 
         Protected Overrides Sub OnDockChanged(e As EventArgs)
             MyBase.OnDockChanged(e)
+            FitSize()
+        End Sub
+
+        Protected Overrides Sub OnParentChanged(e As EventArgs)
+            MyBase.OnParentChanged(e)
             FitSize()
         End Sub
 
