@@ -213,11 +213,6 @@ Namespace DevExpress.XtraEditors
             FitSize()
         End Sub
 
-        Protected Overrides Sub OnParentChanged(e As EventArgs)
-            MyBase.OnParentChanged(e)
-            FitSize()
-        End Sub
-
         Protected Overrides Sub OnPaint(e As PaintEventArgs)
             Dim t As TextOptions = Appearance.TextOptions
             Dim flags As TextFormatFlags = TextFormatFlags.EndEllipsis Or If(t.WordWrap = WordWrap.NoWrap, TextFormatFlags.SingleLine, TextFormatFlags.WordBreak)
