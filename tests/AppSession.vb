@@ -133,18 +133,14 @@ Public NotInheritable Class AppSession
     Public Shared Sub ClickAt(target As Control, point As Point, Optional button As MouseButtons = MouseButtons.Left, Optional clicks As Integer = 1)
         Dim screen As Point = OnUi(Function() target.PointToScreen(point))
         Dim buttonNumber As Integer = If(button = MouseButtons.Right, 3, 1)
-        Using xdotool As Process = Process.Start(New ProcessStartInfo("xdotool", $"mousemove --sync {screen.X} {screen.Y} click --repeat {clicks} --delay 80 {buttonNumber}") With {.UseShellExecute = False})
-            xdotool.WaitForExit()
-        End Using
+        RunTool("xdotool", $"mousemove --sync {screen.X} {screen.Y} click --repeat {clicks} --delay 80 {buttonNumber}")
     End Sub
 
     ''' <summary>
     ''' Presses keys on the real X keyboard (xdotool), e.g. "F2" or "ctrl+n".
     ''' </summary>
     Public Shared Sub PressKey(keys As String)
-        Using xdotool As Process = Process.Start(New ProcessStartInfo("xdotool", "key " & keys) With {.UseShellExecute = False})
-            xdotool.WaitForExit()
-        End Using
+        RunTool("xdotool", "key " & keys)
     End Sub
 
     ''' <summary>
@@ -153,17 +149,22 @@ Public NotInheritable Class AppSession
     ''' </summary>
     Public Shared Sub MarkMinimized(target As Form)
         Dim handle As Long = OnUi(Function() target.Handle.ToInt64())
-        Dim tree As String
-        Using xwininfo As Process = Process.Start(New ProcessStartInfo("xwininfo", $"-tree -id {handle}") With {.UseShellExecute = False, .RedirectStandardOutput = True})
-            tree = xwininfo.StandardOutput.ReadToEnd()
-            xwininfo.WaitForExit()
-        End Using
+        Dim tree As String = RunTool("xwininfo", $"-tree -id {handle}")
         Dim frame As String = Text.RegularExpressions.Regex.Match(tree, "Parent window id: (0x[0-9a-f]+)").Groups(1).Value
-        Using xprop As Process = Process.Start(New ProcessStartInfo("xprop", $"-id {frame} -f _NET_WM_STATE 32a -set _NET_WM_STATE _NET_WM_STATE_HIDDEN") With {.UseShellExecute = False})
-            xprop.WaitForExit()
-        End Using
+        RunTool("xprop", $"-id {frame} -f _NET_WM_STATE 32a -set _NET_WM_STATE _NET_WM_STATE_HIDDEN")
         WaitUntil(Function() target.WindowState = FormWindowState.Minimized)
     End Sub
+
+    ''' <summary>
+    ''' Runs an X tool (xdotool, xwininfo, xprop) to its end and returns what it printed.
+    ''' </summary>
+    Private Shared Function RunTool(program As String, arguments As String) As String
+        Using tool As Process = Process.Start(New ProcessStartInfo(program, arguments) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+            Dim output As String = tool.StandardOutput.ReadToEnd()
+            tool.WaitForExit()
+            Return output
+        End Using
+    End Function
 
     ''' <summary>
     ''' The centre of a grid cell, in the grid control's client coordinates.
