@@ -133,7 +133,7 @@ Partial Class AboutDialog
         Me.lblDescription.Appearance.Options.UseFont = True
         Me.lblDescription.Appearance.Options.UseForeColor = True
         Me.lblDescription.Appearance.Options.UseTextOptions = True
-        Me.lblDescription.Appearance.TextOptions.WordWrap = DevExpress.Utils.WordWrap.NoWrap
+        Me.lblDescription.Appearance.TextOptions.WordWrap = DevExpress.Utils.WordWrap.Wrap
         Me.lblDescription.AutoSizeMode = DevExpress.XtraEditors.LabelAutoSizeMode.Vertical
         Me.lblDescription.Dock = System.Windows.Forms.DockStyle.Fill
         Me.lblDescription.Margin = New System.Windows.Forms.Padding(0, 0, 0, 12)
