@@ -1,10 +1,8 @@
-Imports DevExpress.XtraBars.Ribbon
 Imports DevExpress.XtraEditors
 Imports SiteHealthMonitor.Models
 Imports SiteHealthMonitor.Services
 
 Partial Public Class MainForm
-    Inherits RibbonForm
 
 #Region "定期巡回（UIスレッドでタイマー発火・チェックは await）"
 

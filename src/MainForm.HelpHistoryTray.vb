@@ -4,7 +4,6 @@ Imports DevExpress.XtraGrid.Views.Grid.ViewInfo
 Imports SiteHealthMonitor.Models
 
 Partial Public Class MainForm
-    Inherits DevExpress.XtraBars.Ribbon.RibbonForm
 
 #Region "ヘルプ・ブラウザ連携"
 

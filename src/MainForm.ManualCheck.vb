@@ -1,7 +1,6 @@
 Imports DevExpress.XtraBars
 
 Partial Public Class MainForm
-    Inherits DevExpress.XtraBars.Ribbon.RibbonForm
 
 #Region " 手動チェック "
 

@@ -1,6 +1,4 @@
 Partial Class MainForm
-    Inherits DevExpress.XtraBars.Ribbon.RibbonForm
-
     Friend WithEvents ribbonControlMain As DevExpress.XtraBars.Ribbon.RibbonControl
     Friend WithEvents ribbonStatusBar As DevExpress.XtraBars.Ribbon.RibbonStatusBar
     Friend WithEvents rpHome As DevExpress.XtraBars.Ribbon.RibbonPage

@@ -9,7 +9,6 @@ Imports SiteHealthMonitor.Models
 Imports SiteHealthMonitor.Services
 
 Partial Public Class MainForm
-    Inherits DevExpress.XtraBars.Ribbon.RibbonForm
 
     Private Function ApproveSites(targets As List(Of MonitoredSite)) As Boolean
         ' Only sites that report CanApproveCurrentState are offered. With none, the method returns

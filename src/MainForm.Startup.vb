@@ -6,7 +6,6 @@ Imports SiteHealthMonitor.Models
 Imports SiteHealthMonitor.Services
 
 Partial Public Class MainForm
-    Inherits DevExpress.XtraBars.Ribbon.RibbonForm
 
     Private Shared Sub SetBarItemSvgIcon(item As BarItem, iconType As AppIcon)
         item.ImageOptions.SvgImage = SvgIconProvider.GetIcon(iconType)

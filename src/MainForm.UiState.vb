@@ -5,7 +5,6 @@ Imports SiteHealthMonitor.Services
 Imports System.ComponentModel
 
 Partial Public Class MainForm
-    Inherits DevExpress.XtraBars.Ribbon.RibbonForm
 
     ''' <summary>
     ''' Returns the selected sites, or the focused site when no rows are selected, so commands still

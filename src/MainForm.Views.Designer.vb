@@ -1,6 +1,4 @@
 Partial Class MainForm
-    Inherits DevExpress.XtraBars.Ribbon.RibbonForm
-
     Friend WithEvents bbiHistOpenUrl As DevExpress.XtraBars.BarButtonItem
     Friend WithEvents bbiHistCopyUrl As DevExpress.XtraBars.BarButtonItem
     Friend WithEvents bbiHistCopyRow As DevExpress.XtraBars.BarButtonItem

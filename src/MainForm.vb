@@ -10,7 +10,6 @@ Imports SiteHealthMonitor.Services
 
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()>
 Partial Public Class MainForm
-    Inherits DevExpress.XtraBars.Ribbon.RibbonForm
 
     Private Const DalrilinUrl As String = "https://vendor.example/"
     Private Const LatestVersionUrl As String = "https://vendor.example/freesoft/"
