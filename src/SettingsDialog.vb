@@ -3,7 +3,7 @@ Imports DevExpress.XtraEditors
 Imports SiteHealthMonitor.Models
 Imports SiteHealthMonitor.Services
 
-''' <summary>SCHEDULING_SPEC_PHASE3 のモダン設定ダイアログ（Microsoft 365 Outlook 風）</summary>
+''' <summary>モダン設定ダイアログ（Microsoft 365 Outlook 風）</summary>
 Partial Public Class SettingsDialog
     Inherits XtraForm
 

@@ -106,7 +106,7 @@ Partial Public Class SiteEditDialog
     End Sub
 
     ''' <summary>
-    ''' 文字列に応じてボタン幅を拡張し、@CurrentDPI で自動スケーリングされるようにする。
+    ''' 文字列に応じてボタン幅を拡張し、現在の DPI で自動スケーリングされるようにする。
     ''' </summary>
     Private Sub AdjustButtonSizesForDpi()
         FormLocationHelper.EnsureButtonsFitText(Me,
@@ -167,7 +167,7 @@ Partial Public Class SiteEditDialog
             Return
         End If
 
-        ' Step 6: 除外行ごとに正規表現コンパイル検証
+        ' 除外行ごとに正規表現コンパイル検証
         Dim regexError As String = ValidateExcludeRegexLines(txtExcludeRegex.Text)
         If Not String.IsNullOrEmpty(regexError) Then
             XtraMessageBox.Show(Me, regexError, "正規表現エラー", MessageBoxButtons.OK, MessageBoxIcon.Warning)
@@ -190,7 +190,7 @@ Partial Public Class SiteEditDialog
         ' trimmed each line only for the test.
         ResultCustomExcludeRegex = txtExcludeRegex.Text.Trim()
 
-        ' Step 6 連動: 編集時に URL が変わった場合はフラグを立てる
+        ' 編集時に URL が変わった場合はフラグを立てる
         IsUrlChanged = Not String.IsNullOrEmpty(_editingOriginalUrl) AndAlso
                        Not String.Equals(
                              UrlNormalizer.BuildDuplicateKey(_editingOriginalUrl),

@@ -537,7 +537,7 @@ Namespace Services
                         If cancellationToken.IsCancellationRequested Then
                             Throw
                         End If
-                        ' 【要件：応答タイムアウト】指定時間を超えるとタイムアウトとして扱う
+                        ' 指定時間を超えるとタイムアウトとして扱う
                         result.ResponseTimeMs = CInt(Math.Min(Int32.MaxValue, stopwatch.ElapsedMilliseconds))
                         result.HttpCategory = HttpStatusCategory.Timeout
                         result.HttpErrorMessage = $"応答タイムアウト（{settings.TimeoutSeconds}秒超過）"
