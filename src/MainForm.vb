@@ -115,10 +115,8 @@ Partial Public Class MainForm
         ' The history grid shows only the filtered copy. _allHistory keeps every entry, so
         ' clearing a filter can restore rows without reloading.
         gridHistory.DataSource = _filteredHistory
-        ' RibbonControl.Manager is typed loosely, so it is cast to BarManager to reach
-        ' HighlightedLinkChanged. The cast throws InvalidCastException if the manager is not a
-        ' BarManager. The handler is attached once here and not removed in this constructor.
-        AddHandler DirectCast(ribbonControlMain.Manager, DevExpress.XtraBars.BarManager).HighlightedLinkChanged, AddressOf OnRibbonHighlightedLinkChanged
+        ' The handler is attached once here and not removed in this constructor.
+        AddHandler ribbonControlMain.Manager.HighlightedLinkChanged, AddressOf OnRibbonHighlightedLinkChanged
         ApplySvgIcons()
         ConfigureAllButtonToolTips()
         LoadInitialData()

@@ -91,7 +91,7 @@ Partial Public Class SettingsDialog
     End Sub
 
     Private Shared Function ClampDecimal(ByVal value As Integer, ByVal minVal As Decimal, ByVal maxVal As Decimal) As Decimal
-        Dim d As Decimal = CDec(value)
+        Dim d As Decimal = value
         If d < minVal Then Return minVal
         If d > maxVal Then Return maxVal
         Return d

@@ -82,8 +82,8 @@ Public Class SiteDetailDialog
         Dim superTip As New SuperToolTip()
         superTip.Items.AddTitle(title)
         superTip.Items.Add(description)
-        DirectCast(button, BaseControl).SuperTip = superTip
-        DirectCast(button, BaseControl).ToolTipController = toolTipControllerDialog
+        button.SuperTip = superTip
+        button.ToolTipController = toolTipControllerDialog
     End Sub
 
     Private Sub RenderSiteDetails()

@@ -256,9 +256,9 @@ Namespace Services
 
                 ' The size is only ever enlarged, never reduced below the button's current width
                 ' or height.
-                DirectCast(btn, Control).MinimumSize = New Size(minW, minH)
-                DirectCast(btn, Control).Size = New Size(Math.Max(DirectCast(btn, Control).Width, minW),
-                                                  Math.Max(DirectCast(btn, Control).Height, minH))
+                btn.MinimumSize = New Size(minW, minH)
+                btn.Size = New Size(Math.Max(btn.Width, minW),
+                                    Math.Max(btn.Height, minH))
             Next
         End Sub
 

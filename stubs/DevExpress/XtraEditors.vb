@@ -98,12 +98,6 @@ Namespace DevExpress.XtraEditors
         End Sub
     End Class
 
-    ''' <summary>A control with a super tip, shown through its ToolTipController (SimpleButton, LabelControl).</summary>
-    Public Interface BaseControl
-        Property SuperTip As SuperToolTip
-        Property ToolTipController As ToolTipController
-    End Interface
-
     Friend Module ToolTips
         ''' <summary>Shows a control's super tip through its controller, taking it off the previous one.</summary>
         Sub Assign(c As Control, previous As ToolTipController, controller As ToolTipController, tip As SuperToolTip)
@@ -123,7 +117,6 @@ Namespace DevExpress.XtraEditors
     ''' <summary>A label drawn with its Appearance (font, colour, text options); with AllowHtmlString its tags are not shown (Text keeps them).</summary>
     Public Class LabelControl
         Inherits Label
-        Implements BaseControl
         Private _superTip As SuperToolTip, _controller As ToolTipController
         Private _sizeMode As LabelAutoSizeMode
         Public Property AllowHtmlString As Boolean
@@ -149,7 +142,7 @@ Namespace DevExpress.XtraEditors
             End Set
         End Property
 
-        Public Property SuperTip As SuperToolTip Implements BaseControl.SuperTip
+        Public Property SuperTip As SuperToolTip
             Get
                 Return _superTip
             End Get
@@ -159,7 +152,7 @@ Namespace DevExpress.XtraEditors
             End Set
         End Property
 
-        Public Property ToolTipController As ToolTipController Implements BaseControl.ToolTipController
+        Public Property ToolTipController As ToolTipController
             Get
                 Return _controller
             End Get
@@ -289,7 +282,6 @@ Namespace DevExpress.XtraEditors
 
     Public Class SimpleButton
         Inherits Button
-        Implements BaseControl
         Private _superTip As SuperToolTip, _controller As ToolTipController
         Public ReadOnly Property Appearance As New AppearanceObject()
         Public ReadOnly Property ImageOptions As New ImageOptions()
@@ -298,7 +290,7 @@ Namespace DevExpress.XtraEditors
             AddHandler Appearance.Changed, Sub() Appearance.ApplyTo(Me, False)
         End Sub
 
-        Public Property SuperTip As SuperToolTip Implements BaseControl.SuperTip
+        Public Property SuperTip As SuperToolTip
             Get
                 Return _superTip
             End Get
@@ -308,7 +300,7 @@ Namespace DevExpress.XtraEditors
             End Set
         End Property
 
-        Public Property ToolTipController As ToolTipController Implements BaseControl.ToolTipController
+        Public Property ToolTipController As ToolTipController
             Get
                 Return _controller
             End Get
