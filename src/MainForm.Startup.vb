@@ -160,8 +160,7 @@ Partial Public Class MainForm
     'チェック進捗を進行度バーに反映する（0～100）
     Private Sub SetProgressPercent(percent As Integer)
         ' Values outside 0 to 100 are clamped, so -5 shows as 0 and 130 as 100.
-        Dim value As Integer = ClampInt(percent, 0, 100)
-        beiStatusProgress.EditValue = value
+        beiStatusProgress.EditValue = ClampInt(percent, 0, 100)
     End Sub
 
     Protected Overrides Sub OnLoad(ByVal e As EventArgs)

@@ -33,8 +33,7 @@ Partial Public Class SettingsDialog
         End If
 
         ' A Nothing argument is treated as default settings.
-        Dim initial As MonitorSettings = If(currentSettings, New MonitorSettings())
-        LoadFromSettings(initial)
+        LoadFromSettings(If(currentSettings, New MonitorSettings()))
 
         ApplySvgIcons()
         ConfigureToolTips()

@@ -237,8 +237,7 @@ Namespace Services
             For Each btn As SimpleButton In buttons
                 If btn Is Nothing OrElse btn.IsDisposed Then Continue For
 
-                Dim targetFont As Font
-                targetFont = If(btn.Appearance.Options.UseFont AndAlso btn.Appearance.Font IsNot Nothing, btn.Appearance.Font, btn.Font)
+                Dim targetFont As Font = If(btn.Appearance.Options.UseFont AndAlso btn.Appearance.Font IsNot Nothing, btn.Appearance.Font, btn.Font)
                 Dim textSize As Size = TextRenderer.MeasureText(btn.Text, targetFont)
 
                 Dim iconWidth As Integer = If(btn.ImageOptions.SvgImage IsNot Nothing, svgIconWidth, 0)

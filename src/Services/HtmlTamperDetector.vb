@@ -66,8 +66,7 @@ Public Class HtmlTamperDetector
         snap.ExternalScripts = vScripts
         ' Lines are joined with LF before hashing. For example, ["a.js","b.js"] hashes
         ' "a.js\nb.js", and an empty list hashes the empty string.
-        Dim vScriptsJoined = String.Join(vbLf, vScripts)
-        snap.ExternalScriptsHash = ComputeSha256Hex(vScriptsJoined)
+        snap.ExternalScriptsHash = ComputeSha256Hex(String.Join(vbLf, vScripts))
 
         Dim vHeadText = BuildNormalizedHeadText(vDoc, ignoreDynamicTokens)
         vHeadText = ApplyCustomExcludeRegex(vHeadText, customExcludeRegex)

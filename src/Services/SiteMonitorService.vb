@@ -188,8 +188,7 @@ Namespace Services
             Try
                 ' throwOnInvalid = True makes bad UTF-8 throw, which is what moves decoding on to
                 ' Shift_JIS.
-                Dim utf8Strict As New UTF8Encoding(False, True)
-                Return utf8Strict.GetString(bytes)
+                Return New UTF8Encoding(False, True).GetString(bytes)
             Catch
                 ' 4. Shift_JIS（コードページ932）
                 Try
@@ -512,11 +511,9 @@ Namespace Services
                                     ' A missing Content-Type is treated as HTML. Any media type
                                     ' containing "html" qualifies, e.g. "text/html" or
                                     ' "application/xhtml+xml"; "application/json" does not.
-                                    Dim isHtmlMedia As Boolean = String.IsNullOrEmpty(mediaType) OrElse
-                                                                 mediaType.IndexOf("html", StringComparison.OrdinalIgnoreCase) >= 0 OrElse
-                                                                 Not mediaType.IndexOf("xhtml", StringComparison.OrdinalIgnoreCase) < 0
-
-                                    isHtmlCheckTargetFlag = isHtmlMedia
+                                    isHtmlCheckTargetFlag = String.IsNullOrEmpty(mediaType) OrElse
+                                                            mediaType.IndexOf("html", StringComparison.OrdinalIgnoreCase) >= 0 OrElse
+                                                            Not mediaType.IndexOf("xhtml", StringComparison.OrdinalIgnoreCase) < 0
 
                                     If isHtmlCheckTargetFlag AndAlso response.Content IsNot Nothing Then
                                         Dim bytes As Byte() = Await ReadContentBytesWithLimitAsync(response.Content, MaxHtmlBytesToRead, settings.TimeoutSeconds, cancellationToken).ConfigureAwait(False)
