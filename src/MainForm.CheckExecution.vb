@@ -161,13 +161,13 @@ Partial Public Class MainForm
             End If
         Catch ex As Exception
             If IsClosingOrDisposed() Then Return
-            Dim iocMsg = If(UserFriendlyErrorHelper.IsOfflineLikeException(ex),
+            Dim errorMessage = If(UserFriendlyErrorHelper.IsOfflineLikeException(ex),
                             UserFriendlyErrorHelper.FormatNetworkError(ex, False),
                             $"監視チェック中に予期しないエラーが発生しました。{Environment.NewLine}{UserFriendlyErrorHelper.ExtractInnermostMessage(ex)}")
             SetStatusMessage("チェック中にエラーが発生しました。")
             ' Scheduled runs report errors only in the status bar and never open a dialog.
             If Not isScheduled Then
-                XtraMessageBox.Show(Me, iocMsg, "チェックエラー", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                XtraMessageBox.Show(Me, errorMessage, "チェックエラー", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End If
         Finally
             _isChecking = False

@@ -74,21 +74,21 @@ Partial Public Class MainForm
         Dim hasCritical As Boolean = _sites.Any(Function(s) s.IsEnabled AndAlso s.OverallStatus = OverallHealthStatus.Critical)
         Dim hasWarning As Boolean = _sites.Any(Function(s) s.IsEnabled AndAlso s.OverallStatus = OverallHealthStatus.Warning)
 
-        Dim fgColor As System.Drawing.Color?
+        Dim trayColor As System.Drawing.Color?
         Dim statusText As String
 
         If hasCritical Then
-            fgColor = ColorCriticalFg
+            trayColor = ColorCriticalFg
             statusText = "異常・改ざん検知あり"
         ElseIf hasWarning Then
-            fgColor = ColorWarningFg
+            trayColor = ColorWarningFg
             statusText = "警告あり：SSL期限・リダイレクト等"
         Else
-            fgColor = Nothing
+            trayColor = Nothing
             statusText = "正常監視中"
         End If
 
-        Dim newIcon As System.Drawing.Icon = AppIconLoader.CreateTrayIcon(fgColor)
+        Dim newIcon As System.Drawing.Icon = AppIconLoader.CreateTrayIcon(trayColor)
         Dim oldIcon As System.Drawing.Icon = _currentTrayIcon
         ' The old icon is disposed only after the tray has switched to the new one.
         _currentTrayIcon = newIcon

@@ -124,10 +124,10 @@ Partial Public Class SettingsDialog
     End Sub
 
     Private Sub SetButtonSuperTip(ByVal button As SimpleButton, ByVal title As String, ByVal description As String)
-        Dim st As New SuperToolTip()
-        st.Items.AddTitle(title)
-        st.Items.Add(description)
-        button.SuperTip = st
+        Dim superTip As New SuperToolTip()
+        superTip.Items.AddTitle(title)
+        superTip.Items.Add(description)
+        button.SuperTip = superTip
         button.ToolTipController = toolTipControllerDialog
     End Sub
 
@@ -135,8 +135,8 @@ Partial Public Class SettingsDialog
         FormLocationHelper.EnsureButtonsFitText(Me, New SimpleButton() {btnOk, btnCancel, btnResetDefaults})
 
         ' The panel must fit the button, its margin, the panel padding and 6 extra pixels.
-        Dim neededBtn As Integer = btnOk.Height + btnOk.Margin.Vertical + pnlButtons.Padding.Vertical + 6
-        pnlButtons.Height = Math.Max(pnlButtons.Height, neededBtn)
+        Dim minPanelHeight As Integer = btnOk.Height + btnOk.Margin.Vertical + pnlButtons.Padding.Vertical + 6
+        pnlButtons.Height = Math.Max(pnlButtons.Height, minPanelHeight)
 
         Dim dpiScale As Double = FormLocationHelper.GetDpiScale(Me)
         ' Fallback minimums scale with DPI. At 150%, 98 becomes 147.
@@ -150,8 +150,8 @@ Partial Public Class SettingsDialog
                                       grpTrayOptions.Height + grpTrayOptions.Margin.Vertical +
                                       CInt(16 * dpiScale)
 
-        Dim headerPadding As Integer = CInt(80 * dpiScale)
-        Dim neededWidth As Integer = btnResetDefaults.Width + btnOk.Width + btnCancel.Width + headerPadding
+        Dim buttonRowPadding As Integer = CInt(80 * dpiScale)
+        Dim neededWidth As Integer = btnResetDefaults.Width + btnOk.Width + btnCancel.Width + buttonRowPadding
 
         Dim targetClientWidth As Integer = Math.Max(ClientSize.Width, neededWidth)
         Dim targetClientHeight As Integer = Math.Max(ClientSize.Height, neededHeight)

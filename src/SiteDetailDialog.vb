@@ -109,111 +109,111 @@ Public Class SiteDetailDialog
         btnApprove.Enabled = Not _isChecking AndAlso _site.CanApproveCurrentState AndAlso _approveCallback IsNot Nothing
 
         ' ---- SSL・サイト稼働状況 ----
-        Dim instructions As New StringBuilder()
-        instructions.AppendLine($"監視URL      : {_site.Url}")
+        Dim sslDetail As New StringBuilder()
+        sslDetail.AppendLine($"監視URL      : {_site.Url}")
         ' The final URL is shown only when it differs from the monitored URL, ignoring case, such
         ' as after a redirect.
         If Not String.IsNullOrWhiteSpace(_site.LastFinalUrl) AndAlso
            Not String.Equals(_site.Url, _site.LastFinalUrl, StringComparison.OrdinalIgnoreCase) Then
-            instructions.AppendLine($"最終到達URL  : {_site.LastFinalUrl}")
+            sslDetail.AppendLine($"最終到達URL  : {_site.LastFinalUrl}")
         End If
-        instructions.AppendLine($"HTTP応答     : {_site.HttpDisplay}（応答速度: {_site.ResponseTimeDisplay}）")
+        sslDetail.AppendLine($"HTTP応答     : {_site.HttpDisplay}（応答速度: {_site.ResponseTimeDisplay}）")
         If Not String.IsNullOrWhiteSpace(_site.LastHttpErrorMessage) Then
-            instructions.AppendLine($"HTTP詳細     : {_site.LastHttpErrorMessage}")
+            sslDetail.AppendLine($"HTTP詳細     : {_site.LastHttpErrorMessage}")
         End If
-        instructions.AppendLine($"最終チェック : {_site.LastCheckedAtDisplay}")
-        instructions.AppendLine("----------------------------------------")
+        sslDetail.AppendLine($"最終チェック : {_site.LastCheckedAtDisplay}")
+        sslDetail.AppendLine("----------------------------------------")
 
         Dim ssl = _site.LastSslResult
         ' A missing SSL result is treated the same as "not checked".
         If ssl Is Nothing OrElse ssl.Status = SslStatus.NotChecked Then
-            instructions.AppendLine("SSL証明書    : 未チェック")
+            sslDetail.AppendLine("SSL証明書    : 未チェック")
         ElseIf ssl.Status = SslStatus.NotApplicable Then
-            instructions.AppendLine("SSL証明書    : 対象外（HTTPサイト）")
+            sslDetail.AppendLine("SSL証明書    : 対象外（HTTPサイト）")
         Else
-            instructions.AppendLine($"SSL状態      : {ssl.StatusLabel}（{ssl.DaysRemainingDisplay}）")
+            sslDetail.AppendLine($"SSL状態      : {ssl.StatusLabel}（{ssl.DaysRemainingDisplay}）")
             ' The validity period is shown only when both dates are present.
             If ssl.NotBefore.HasValue AndAlso ssl.NotAfter.HasValue Then
-                instructions.AppendLine($"有効期間     : {ssl.NotBefore.Value:yyyy-MM-dd} ～ {ssl.NotAfter.Value:yyyy-MM-dd HH:mm}")
+                sslDetail.AppendLine($"有効期間     : {ssl.NotBefore.Value:yyyy-MM-dd} ～ {ssl.NotAfter.Value:yyyy-MM-dd HH:mm}")
             End If
             If Not String.IsNullOrWhiteSpace(ssl.Subject) Then
-                instructions.AppendLine($"証明書の対象 : {ssl.Subject}")
+                sslDetail.AppendLine($"証明書の対象 : {ssl.Subject}")
             End If
             If Not String.IsNullOrWhiteSpace(ssl.Issuer) Then
-                instructions.AppendLine($"発行元       : {ssl.Issuer}")
+                sslDetail.AppendLine($"発行元       : {ssl.Issuer}")
             End If
             If Not String.IsNullOrWhiteSpace(ssl.PolicyErrorSummary) Then
-                instructions.AppendLine($"検証エラー   : {ssl.PolicyErrorSummary}")
+                sslDetail.AppendLine($"検証エラー   : {ssl.PolicyErrorSummary}")
             End If
             If Not String.IsNullOrWhiteSpace(ssl.ErrorMessage) Then
-                instructions.AppendLine($"詳細メッセージ: {ssl.ErrorMessage}")
+                sslDetail.AppendLine($"詳細メッセージ: {ssl.ErrorMessage}")
             End If
         End If
 
         If Not String.IsNullOrWhiteSpace(_site.Memo) Then
-            instructions.AppendLine("----------------------------------------")
-            instructions.AppendLine("管理メモ     : " & _site.Memo)
+            sslDetail.AppendLine("----------------------------------------")
+            sslDetail.AppendLine("管理メモ     : " & _site.Memo)
         End If
 
         ' Text is replaced rather than appended, so re-rendering after approval does not duplicate
         ' lines.
-        txtSslDetail.Text = instructions.ToString()
+        txtSslDetail.Text = sslDetail.ToString()
 
         ' ---- 改ざん検知・外部スクリプト比較 ----
-        Dim tamperInstructions As New StringBuilder()
+        Dim tamperDetail As New StringBuilder()
         Dim tamper = _site.LastTamperResult
 
-        tamperInstructions.AppendLine($"改ざん状態     : {_site.TamperStatusDisplay}")
-        tamperInstructions.AppendLine($"正常基準の承認 : {_site.BaselineApprovedAtDisplay}")
+        tamperDetail.AppendLine($"改ざん状態     : {_site.TamperStatusDisplay}")
+        tamperDetail.AppendLine($"正常基準の承認 : {_site.BaselineApprovedAtDisplay}")
 
         If tamper IsNot Nothing AndAlso Not String.IsNullOrWhiteSpace(tamper.Summary) Then
-            tamperInstructions.AppendLine($"判定結果       : {tamper.Summary}")
+            tamperDetail.AppendLine($"判定結果       : {tamper.Summary}")
         End If
 
         ' Comparison details need a snapshot. Without one, only a note about the exclude pattern
         ' can appear.
         If tamper IsNot Nothing AndAlso tamper.HasSnapshot Then
-            tamperInstructions.AppendLine("----------------------------------------")
+            tamperDetail.AppendLine("----------------------------------------")
 
             ' HTML構造の比較結果
-            tamperInstructions.AppendLine($"・ページ設定領域（head） : {If(tamper.HeadChanged, "【変更あり・要確認】", "変更なし（一致）")}")
-            tamperInstructions.AppendLine($"・ページ本文領域（body） : {If(tamper.BodyChanged, "【変更あり・要確認】", "変更なし（一致）")}")
+            tamperDetail.AppendLine($"・ページ設定領域（head） : {If(tamper.HeadChanged, "【変更あり・要確認】", "変更なし（一致）")}")
+            tamperDetail.AppendLine($"・ページ本文領域（body） : {If(tamper.BodyChanged, "【変更あり・要確認】", "変更なし（一致）")}")
 
             ' 外部スクリプトの比較結果
-            tamperInstructions.AppendLine($"・外部スクリプト一覧     : {If(tamper.ExternalScriptsChanged, "【変更あり・要確認】", "変更なし（一致）")}（{If(tamper.CurrentExternalScripts IsNot Nothing, tamper.CurrentExternalScripts.Count, 0)}件）")
+            tamperDetail.AppendLine($"・外部スクリプト一覧     : {If(tamper.ExternalScriptsChanged, "【変更あり・要確認】", "変更なし（一致）")}（{If(tamper.CurrentExternalScripts IsNot Nothing, tamper.CurrentExternalScripts.Count, 0)}件）")
 
             ' 追加された外部スクリプト（アラート対象）
             If tamper.AddedExternalScripts IsNot Nothing AndAlso tamper.AddedExternalScripts.Count > 0 Then
-                tamperInstructions.AppendLine()
-                tamperInstructions.AppendLine("【！】追加された外部スクリプト（要確認）：")
+                tamperDetail.AppendLine()
+                tamperDetail.AppendLine("【！】追加された外部スクリプト（要確認）：")
                 For Each s In tamper.AddedExternalScripts
-                    tamperInstructions.AppendLine("  + " & s)
+                    tamperDetail.AppendLine("  + " & s)
                 Next
             End If
 
             ' 削除された外部スクリプト
             If tamper.RemovedExternalScripts IsNot Nothing AndAlso tamper.RemovedExternalScripts.Count > 0 Then
-                tamperInstructions.AppendLine()
-                tamperInstructions.AppendLine("【参考】削除された外部スクリプト：")
+                tamperDetail.AppendLine()
+                tamperDetail.AppendLine("【参考】削除された外部スクリプト：")
                 For Each s In tamper.RemovedExternalScripts
-                    tamperInstructions.AppendLine("  - " & s)
+                    tamperDetail.AppendLine("  - " & s)
                 Next
             End If
 
             ' 現在の外部スクリプト一覧
             If tamper.CurrentExternalScripts IsNot Nothing AndAlso tamper.CurrentExternalScripts.Count > 0 Then
-                tamperInstructions.AppendLine()
-                tamperInstructions.AppendLine($"現在読み込まれている外部スクリプト（{tamper.CurrentExternalScripts.Count}件）：")
+                tamperDetail.AppendLine()
+                tamperDetail.AppendLine($"現在読み込まれている外部スクリプト（{tamper.CurrentExternalScripts.Count}件）：")
                 For Each s In tamper.CurrentExternalScripts
-                    tamperInstructions.AppendLine("  ・" & s)
+                    tamperDetail.AppendLine("  ・" & s)
                 Next
             End If
 
         ElseIf Not String.IsNullOrWhiteSpace(_site.CustomExcludeRegex) Then
-            tamperInstructions.AppendLine("除外パターン設定あり（チェック実行後に比較結果を表示）")
+            tamperDetail.AppendLine("除外パターン設定あり（チェック実行後に比較結果を表示）")
         End If
 
-        txtTamperDetail.Text = tamperInstructions.ToString()
+        txtTamperDetail.Text = tamperDetail.ToString()
     End Sub
 
     Private Sub AdjustButtonSizesForDpi()

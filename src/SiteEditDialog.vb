@@ -113,11 +113,11 @@ Partial Public Class SiteEditDialog
             {btnOk, btnCancel})
 
         ' パネル高さもボタンに合わせて拡張
-        Dim btnMinHeight As Integer = btnOk.Height + btnOk.Margin.Vertical +
+        Dim minPanelHeight As Integer = btnOk.Height + btnOk.Margin.Vertical +
                                       pnlButtons.Padding.Vertical + 6
         ' Max only ever grows the panel. With designer sizes the minimum is 34 + 4 + 20 + 6 =
         ' 64, so the 56-pixel panel grows to 64.
-        pnlButtons.Height = Math.Max(pnlButtons.Height, btnMinHeight)
+        pnlButtons.Height = Math.Max(pnlButtons.Height, minPanelHeight)
     End Sub
 
     ''' <summary>

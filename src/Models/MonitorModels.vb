@@ -199,7 +199,7 @@ Namespace Models
             ' result itself must not be Nothing.
             Dim sslDays As String = If(result.SslResult IsNot Nothing, result.SslResult.DaysRemainingDisplay, "-")
             Dim sslNotAfter As String = If(result.SslResult IsNot Nothing, result.SslResult.NotAfterDisplay, "-")
-            Dim tamperStatus As String = If(result.TamperResult IsNot Nothing, result.TamperResult.StatusLabel, "-")
+            Dim tamperLabel As String = If(result.TamperResult IsNot Nothing, result.TamperResult.StatusLabel, "-")
 
             Return New MonitorHistoryEntry() With {
                 .CheckedAt = result.CheckedAt,
@@ -212,7 +212,7 @@ Namespace Models
                 .ResponseTimeMs = result.ResponseTimeMs,
                 .SslDaysRemainingDisplay = sslDays,
                 .SslNotAfterDisplay = sslNotAfter,
-                .TamperStatusDisplay = tamperStatus,
+                .TamperStatusDisplay = tamperLabel,
                 .DetailMessage = result.SummaryMessage
             }
         End Function

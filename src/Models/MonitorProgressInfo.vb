@@ -38,10 +38,10 @@ Public Class MonitorProgressInfo
             If TotalCount <= 0 Then Return 0
             ' Computed in Double and rounded by CInt, e.g. 1 of 3 gives 33 and 2 of 3 gives 67.
             ' Counts outside the total are clamped to 0–100 below.
-            Dim ratio As Integer = CInt(CompletedCount / TotalCount * 100)
-            If ratio < 0 Then Return 0
-            If ratio > 100 Then Return 100
-            Return ratio
+            Dim percent As Integer = CInt(CompletedCount / TotalCount * 100)
+            If percent < 0 Then Return 0
+            If percent > 100 Then Return 100
+            Return percent
         End Get
     End Property
 End Class

@@ -29,7 +29,7 @@ Namespace Services
 		''' 1 列目と 2 列目が入れ替わっている行は並べ替えて読む。
 		''' </summary>
 		Public Function ImportSitesFromCsv(filePath As String, existingSites As IEnumerable(Of MonitoredSite)) As CsvImportResult
-			Dim tally As New CsvImportResult()
+			Dim importResult As New CsvImportResult()
 			Dim existingKeys As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase)
 			If existingSites IsNot Nothing Then
 				For Each site In existingSites
@@ -71,14 +71,14 @@ Namespace Services
 
 				''  1 列目が URL とみなせないほど壊れている行、または正規化済みキー同士の重複行を弾く
 				If Not LooksLikeUrlCell(rawUrl) Then
-					tally.SkippedInvalidCount += 1
+					importResult.SkippedInvalidCount += 1
 					Continue For
 				End If
 
 				Dim normalized As Uri = Nothing
 				Dim normError As String = String.Empty
 				If Not UrlNormalizer.TryNormalizeUrl(rawUrl, normalized, normError) Then
-					tally.SkippedInvalidCount += 1
+					importResult.SkippedInvalidCount += 1
 					Continue For
 				End If
 
@@ -86,7 +86,7 @@ Namespace Services
 				' so duplicates within the file are caught as well as those already registered.
 				Dim newKey As String = UrlNormalizer.BuildDuplicateKey(normalized.AbsoluteUri)
 				If existingKeys.Contains(newKey) Then
-					tally.SkippedDuplicateCount += 1
+					importResult.SkippedDuplicateCount += 1
 					Continue For
 				End If
 				existingKeys.Add(newKey)
@@ -99,9 +99,9 @@ Namespace Services
 					.IsEnabled = True,
 					.CreatedAt = DateTime.Now
 				}
-				tally.ImportedSites.Add(site)
+				importResult.ImportedSites.Add(site)
 			Next
-			Return tally
+			Return importResult
 		End Function
 
 		''' <summary>サイトの最新状態を CSV に書き出す。</summary>

@@ -190,18 +190,18 @@ Namespace Services
             child.StartPosition = FormStartPosition.Manual
 
             ' An explicit owner takes precedence over child.Owner.
-            Dim mainForm As Form = If(owner, child.Owner)
+            Dim ownerForm As Form = If(owner, child.Owner)
             Dim area As Rectangle
             Dim baseX As Integer
             Dim baseY As Integer
 
             ' With a live owner, the child opens offset down and to the right from the owner, on
             ' the owner's screen. Without one, it is centered on its own screen.
-            If mainForm IsNot Nothing AndAlso Not mainForm.IsDisposed Then
-                area = Screen.FromControl(mainForm).WorkingArea
-                Dim offX As Integer = CInt(ChildOffsetLogicalPx * GetDpiScale(child))
-                baseX = mainForm.Left + offX
-                baseY = mainForm.Top + offX
+            If ownerForm IsNot Nothing AndAlso Not ownerForm.IsDisposed Then
+                area = Screen.FromControl(ownerForm).WorkingArea
+                Dim offset As Integer = CInt(ChildOffsetLogicalPx * GetDpiScale(child))
+                baseX = ownerForm.Left + offset
+                baseY = ownerForm.Top + offset
             Else
                 area = Screen.FromControl(child).WorkingArea
                 baseX = area.Left + Math.Max(0, (area.Width - child.Width) \ 2)
@@ -231,7 +231,7 @@ Namespace Services
             Dim minHorizontalPadding As Integer = CInt(36 * scale)
             Dim buttonHeight As Integer = CInt(32 * scale)
             Dim svgIconWidth As Integer = CInt(24 * scale)
-            Dim iconSpacing As Integer = CInt(14 * scale)
+            Dim minVerticalPadding As Integer = CInt(14 * scale)
             Dim measurementErrorMargin As Integer = CInt(16 * scale)
 
             For Each btn As SimpleButton In buttons
@@ -241,17 +241,17 @@ Namespace Services
                 Dim textSize As Size = TextRenderer.MeasureText(btn.Text, targetFont)
 
                 Dim iconWidth As Integer = If(btn.ImageOptions.SvgImage IsNot Nothing, svgIconWidth, 0)
-                Dim designerBestSize As Size = btn.CalcBestSize()
+                Dim bestSize As Size = btn.CalcBestSize()
 
                 ' The width is the larger of DevExpress's best size plus a margin and the measured
                 ' text plus icon plus padding. For example, at scale 1.0, 60 px of text with an
                 ' SVG icon gives 60 + 24 + 36 = 120.
                 Dim minW As Integer =
-                    Math.Max(designerBestSize.Width + measurementErrorMargin,
+                    Math.Max(bestSize.Width + measurementErrorMargin,
                              textSize.Width + iconWidth + minHorizontalPadding)
                 Dim minH As Integer =
-                    Math.Max(designerBestSize.Height + CInt(4 * scale),
-                             Math.Max(buttonHeight, textSize.Height + iconSpacing))
+                    Math.Max(bestSize.Height + CInt(4 * scale),
+                             Math.Max(buttonHeight, textSize.Height + minVerticalPadding))
 
                 ' The size is only ever enlarged, never reduced below the button's current width
                 ' or height.

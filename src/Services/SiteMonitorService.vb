@@ -165,10 +165,10 @@ Namespace Services
             End If
 
             ' 1. HTTPヘッダーのcharsetを最優先
-            Dim encoding As Encoding = TryResolveEncoding(headerCharset)
-            If encoding IsNot Nothing Then
+            Dim headerEncoding As Encoding = TryResolveEncoding(headerCharset)
+            If headerEncoding IsNot Nothing Then
                 ' The header charset wins even if a meta tag in the body names another encoding.
-                Return encoding.GetString(bytes)
+                Return headerEncoding.GetString(bytes)
             End If
 
             ' 2. 本文先頭4KBをASCII相当で走査し、metaタグのcharsetを拾う
@@ -264,14 +264,14 @@ Namespace Services
                         ' The request is clamped to the bytes left, so the result never exceeds
                         ' maxBytes. A larger body is cut without an error. At 5 MB that is 320
                         ' full 16 KB reads.
-                        Dim read As Integer = Math.Min(buffer.Length, maxBytes - totalRead)
-                        Dim r As Integer = Await ReadWithDeadlineAsync(stream, buffer, read, deadlineUtc, cancellationToken).ConfigureAwait(False)
+                        Dim bytesToRead As Integer = Math.Min(buffer.Length, maxBytes - totalRead)
+                        Dim bytesRead As Integer = Await ReadWithDeadlineAsync(stream, buffer, bytesToRead, deadlineUtc, cancellationToken).ConfigureAwait(False)
                         ' Zero means end of stream.
-                        If r <= 0 Then
+                        If bytesRead <= 0 Then
                             Exit While
                         End If
-                        ms.Write(buffer, 0, r)
-                        totalRead += r
+                        ms.Write(buffer, 0, bytesRead)
+                        totalRead += bytesRead
                     End While
 
                     Return ms.ToArray()
@@ -456,7 +456,7 @@ Namespace Services
             ' === HTTP生存確認 ===
             Dim html As String = Nothing
             Dim isHtmlCheckTargetFlag As Boolean = False
-            Dim finalUriForStatus As Uri = targetUri
+            Dim finalUri As Uri = targetUri
 
             Dim stopwatch As Stopwatch = Stopwatch.StartNew()
             ' Cookies are off, so every check starts with no session state. A new handler per site
@@ -490,8 +490,8 @@ Namespace Services
                                 ' With automatic redirects, RequestUri here is the last URL
                                 ' requested. Both SSL inspection and tamper analysis use it.
                                 If response.RequestMessage IsNot Nothing AndAlso response.RequestMessage.RequestUri IsNot Nothing Then
-                                    finalUriForStatus = response.RequestMessage.RequestUri
-                                    result.FinalUrl = finalUriForStatus.AbsoluteUri
+                                    finalUri = response.RequestMessage.RequestUri
+                                    result.FinalUrl = finalUri.AbsoluteUri
                                 End If
 
                                 Dim statusCode As Integer = CInt(response.StatusCode)
@@ -557,8 +557,8 @@ Namespace Services
             cancellationToken.ThrowIfCancellationRequested()
 
             ' === SSL検査（HTTPS対象のみ） ===
-            Dim sslUri As Uri = If(String.Equals(finalUriForStatus.Scheme, Uri.UriSchemeHttps, StringComparison.OrdinalIgnoreCase),
-                                   finalUriForStatus, targetUri)
+            Dim sslUri As Uri = If(String.Equals(finalUri.Scheme, Uri.UriSchemeHttps, StringComparison.OrdinalIgnoreCase),
+                                   finalUri, targetUri)
             ' An http URL that redirected to https is inspected at the https target. Otherwise the
             ' requested URI is passed as is.
             result.SslResult = Await _sslInspector.InspectAsync(sslUri, settings.SslWarningDays, settings.TimeoutSeconds, cancellationToken).ConfigureAwait(False)
@@ -570,7 +570,7 @@ Namespace Services
                 ' Analysis needs a 2xx status, an HTML media type and a decoded body. A null body
                 ' falls to the else branch.
                 Try
-                    Dim snapshot As HtmlSnapshot = _tamperDetector.AnalyzeHtml(html, finalUriForStatus, settings.IgnoreDynamicTokens, site.CustomExcludeRegex)
+                    Dim snapshot As HtmlSnapshot = _tamperDetector.AnalyzeHtml(html, finalUri, settings.IgnoreDynamicTokens, site.CustomExcludeRegex)
                     Dim baselineCreated As Boolean = False
                     ' baselineCreated is set by CompareWithBaseline; when True,
                     ' EvaluateOverallStatus shows the first-check message instead of response time
