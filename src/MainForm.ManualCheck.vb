@@ -22,7 +22,7 @@ Partial Public Class MainForm
         Await RunAllSitesCheckAsync()
     End Sub
 
-    ''' <summary>ヘルスチェックの共通実行ロジック</summary>
+    ''' <summary>監視が有効な全サイトをチェックする</summary>
     Private Async Function RunAllSitesCheckAsync() As Task
         ' ToList takes a snapshot of the enabled sites, so the check runs on the list as it stood
         ' at the click.

@@ -95,8 +95,8 @@ Partial Public Class MainForm
         _filteredHistory = New BindingList(Of MonitorHistoryEntry)()
         _settings = New MonitorSettings()
         ' Set before InitializeComponent and LoadInitialData, so handlers raised while the
-        ' designer builds controls or data is loaded can tell that setup is under way. Nothing in
-        ' this constructor clears it again.
+        ' designer builds controls or data is loaded can tell that setup is under way.
+        ' LoadInitialData clears it when loading ends.
         _isLoadingUi = True
         ' Starts as an empty string rather than Nothing, meaning no site has triggered an alert
         ' yet.

@@ -231,7 +231,7 @@ Public Class SiteDetailDialog
         ' Sizing runs again here and in OnShown because control sizes can still change after the
         ' constructor, for example through DPI auto-scaling when the form loads.
         AdjustButtonSizesForDpi()
-        ' サイズと場所を設定
+        ' 場所を設定
         FormLocationHelper.ApplyChildFormLocation(Me, Me.Owner)
     End Sub
 

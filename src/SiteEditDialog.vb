@@ -139,7 +139,7 @@ Partial Public Class SiteEditDialog
     Protected Overrides Sub OnFormClosed(e As FormClosedEventArgs)
         MyBase.OnFormClosed(e)
         If _dialogIcon IsNot Nothing Then
-            ' The form drops its reference before the shared icon is disposed, so it never
+            ' The form drops its reference before the icon is disposed, so it never
             ' holds a disposed icon.
             Me.Icon = Nothing
             _dialogIcon.Dispose()
@@ -212,7 +212,7 @@ Partial Public Class SiteEditDialog
 
         ' CRLF becomes LF before splitting; a lone CR left at a line end is removed by the
         ' Trim below.
-        Dim lines = rawText.Replace(vbCrLf, vbLf).Split(Chr(10))
+        Dim lines = rawText.Replace(vbCrLf, vbLf).Split(ControlChars.Lf)
         For i As Integer = 0 To lines.Length - 1
             Dim line = lines(i).Trim()
             If String.IsNullOrEmpty(line) Then Continue For

@@ -1,6 +1,6 @@
 Namespace Models
 ''' <summary>
-''' 監視設定（app_settings テーブルに永続化されるアプリケーション設定）
+''' 監視設定（settings.json に保存されるアプリケーション設定）
 ''' </summary>
 Public Class MonitorSettings
     ''' <summary>

@@ -51,7 +51,7 @@ Namespace Services
 				' content.
 				If isFirstRow Then
 					isFirstRow = False
-					'' ヘッダ行（日本語 / 英語キーワード含有、または URL らしい値がどこにもない行）は取り込み対象から外す。
+					' ヘッダ行（日本語 / 英語キーワード含有、または URL らしい値がどこにもない行）は取り込み対象から外す。
 					If IsHeaderRow(cells) Then Continue For
 					' A first row with no URL-like cell is dropped without being counted as
 					' invalid.
@@ -62,14 +62,14 @@ Namespace Services
 				Dim memo As String = If(cells.Count >= 3, cells(2).Trim(), String.Empty)
 				Dim exclude As String = If(cells.Count >= 4, cells(3).Trim(), String.Empty)
 
-				'' 列の入れ替わりを救済する: 1 列目が URL らしくなく、2 列目が URL らしい場合に並べ替える
+				' 列の入れ替わりを救済する: 1 列目が URL らしくなく、2 列目が URL らしい場合に並べ替える
 				If (Not IsExplicitHttpUrl(rawUrl) AndAlso IsExplicitHttpUrl(siteName)) OrElse (Not LooksLikeUrlCell(rawUrl) AndAlso LooksLikeUrlCell(siteName)) Then
 					Dim swap As String = rawUrl
 					rawUrl = siteName
 					siteName = swap
 				End If
 
-				''  1 列目が URL とみなせないほど壊れている行、または正規化済みキー同士の重複行を弾く
+				' 1 列目が URL とみなせないほど壊れている行、または正規化済みキー同士の重複行を弾く
 				If Not LooksLikeUrlCell(rawUrl) Then
 					importResult.SkippedInvalidCount += 1
 					Continue For
@@ -111,7 +111,7 @@ Namespace Services
 			If sites IsNot Nothing Then
 				For Each site In sites
 					Dim issuer As String = If(site.LastSslResult IsNot Nothing, site.LastSslResult.Issuer, String.Empty)
-					'' SSL残日数は整数ベースにして、CSV側で日付計算ができるようにする
+					' SSL残日数は整数ベースにして、CSV側で日付計算ができるようにする
 					Dim daysRemaining As String = If(site.LastSslResult IsNot Nothing AndAlso site.LastSslResult.DaysRemaining.HasValue, site.LastSslResult.DaysRemaining.Value.ToString(), site.SslDaysRemainingDisplay)
 					Dim tamperSummary As String = If(site.LastTamperResult IsNot Nothing, site.LastTamperResult.Summary, String.Empty)
 					Dim addedScripts As String = If(site.LastTamperResult IsNot Nothing AndAlso site.LastTamperResult.AddedExternalScripts IsNot Nothing,
@@ -172,7 +172,7 @@ Namespace Services
 			File.WriteAllText(filePath, csv.ToString(), New UTF8Encoding(encoderShouldEmitUTF8Identifier:=True))
 		End Sub
 
-		'' ===== 内部補助 =====
+		' ===== 内部補助 =====
 
 		''' <summary>http(s):// で始まるか</summary>
 		Private Shared Function IsExplicitHttpUrl(value As String) As Boolean
@@ -191,14 +191,14 @@ Namespace Services
 			' Embedded whitespace rejects site names such as "My Site" before the domain checks.
 			If trimmed.Any(AddressOf Char.IsWhiteSpace) Then Return False
 
-			'' スラッシュ以降のパス部分は無視してドメイン先頭をドット区切りで検査する
+			' スラッシュ以降のパス部分は無視してドメイン先頭をドット区切りで検査する
 			Dim domainPart As String = trimmed.Split("/"c)(0)
 			' "example.com/path" passes on "example.com"; ".com" and "example." are rejected.
 			If domainPart.Contains(".") AndAlso Not domainPart.StartsWith(".", StringComparison.Ordinal) AndAlso Not domainPart.EndsWith(".", StringComparison.Ordinal) Then
 				Return True
 			End If
 
-			'' localhost / ポート付きの単語
+			' localhost / ポート付きの単語
 			Dim hostCandidate As String = domainPart
 			Dim hasPort As Boolean = False
 			Dim portIndex As Integer = domainPart.IndexOf(":"c)
@@ -219,17 +219,17 @@ Namespace Services
 			Dim firstCell As String = fields(0).Trim().ToLowerInvariant()
 			Dim secondCell As String = If(fields.Count >= 2, fields(1).Trim().ToLowerInvariant(), String.Empty)
 
-			'' 1 列目が URL 系のヘッダキーワードなら、2 列目が無くても確実にヘッダ。
+			' 1 列目が URL 系のヘッダキーワードなら、2 列目が無くても確実にヘッダ。
 			If firstCell = "url" OrElse firstCell = "監視url" OrElse firstCell = "サイトurl" OrElse firstCell = "アドレス" Then
 				Return True
 			End If
-			'' 1 列目がサイト名系 + 2 列目が URL 系のパターン（例: "サイト名,url"）
+			' 1 列目がサイト名系 + 2 列目が URL 系のパターン（例: "サイト名,url"）
 			If (firstCell = "サイト名" OrElse firstCell = "name" OrElse firstCell = "site") AndAlso
 			   (secondCell = "url" OrElse secondCell = "監視url" OrElse secondCell = "サイトurl") Then
 				Return True
 			End If
 
-			'' URL らしき値を含まず、既知のヘッダキーワードを含む行をヘッダとみなす。
+			' URL らしき値を含まず、既知のヘッダキーワードを含む行をヘッダとみなす。
 			If fields.Any(Function(f) IsExplicitHttpUrl(f) OrElse f.Trim().Contains(".")) Then Return False
 			Return fields.Any(Function(f) HeaderWords.Contains(f.Trim().ToLowerInvariant()))
 		End Function
@@ -246,12 +246,12 @@ Namespace Services
 				End Using
 			End Using
 
-			'' UTF-8 BOM
+			' UTF-8 BOM
 			If bytes.Length >= 3 AndAlso bytes(0) = &HEF AndAlso bytes(1) = &HBB AndAlso bytes(2) = &HBF Then
 				Return Encoding.UTF8.GetString(bytes, 3, bytes.Length - 3)
 			End If
 
-			'' まず UTF-8 (BOM なし) でデコードを試し、失敗したら Shift_JIS にフォールバック
+			' まず UTF-8 (BOM なし) でデコードを試し、失敗したら Shift_JIS にフォールバック
 			Try
 				' Strict decoding throws on invalid bytes instead of substituting them, which is
 				' what makes the Shift_JIS fallback below reachable.
@@ -333,7 +333,7 @@ Namespace Services
 				' NumberStyles.Number also accepts thousands separators, so "-1,234.5" stays
 				' unprefixed and is only quoted.
 				Dim isNumberText As Boolean = (value = "-" OrElse Decimal.TryParse(value, NumberStyles.Number, CultureInfo.InvariantCulture, parsed))
-				'' 式インジェクション対策 (CWE-1236)。ただし -12.5 などの負数を保護する
+				' 式インジェクション対策 (CWE-1236)。ただし -12.5 などの負数を保護する
 				If firstChar = "="c OrElse firstChar = "+"c OrElse firstChar = "@"c OrElse
 				   firstChar = ControlChars.Tab OrElse firstChar = ControlChars.Cr OrElse firstChar = ControlChars.Lf OrElse
 				   (firstChar = "-"c AndAlso Not isNumberText) Then
