@@ -230,18 +230,6 @@ Namespace Services
         End Function
 
         ''' <summary>
-        ''' 例外チェーンの最内殻からメッセージを抽出する
-        ''' </summary>
-        Private Shared Function ExtractInnermostMessage(ex As Exception) As String
-            ' ex must not be Nothing; the walk stops at the first exception without an inner one.
-            Dim current As Exception = ex
-            Do While current.InnerException IsNot Nothing
-                current = current.InnerException
-            Loop
-            Return current.Message
-        End Function
-
-        ''' <summary>
         ''' HTTPコンテンツを上限バイト数まで読み込む（巨大ページ対策）
         ''' </summary>
         Private Shared Async Function ReadContentBytesWithLimitAsync(content As HttpContent, maxBytes As Integer, timeoutSeconds As Integer, cancellationToken As CancellationToken) As Task(Of Byte())

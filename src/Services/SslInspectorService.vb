@@ -269,13 +269,5 @@ Namespace Services
                     Return If(String.IsNullOrWhiteSpace(info), status.Status.ToString(), info)
             End Select
         End Function
-
-        Private Shared Function ExtractInnermostMessage(ex As Exception) As String
-            Dim current As Exception = ex
-            While current.InnerException IsNot Nothing
-                current = current.InnerException
-            End While
-            Return current.Message
-        End Function
     End Class
 End Namespace
