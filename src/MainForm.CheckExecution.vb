@@ -162,8 +162,8 @@ Partial Public Class MainForm
         Catch ex As Exception
             If IsClosingOrDisposed() Then Return
             Dim errorMessage = If(UserFriendlyErrorHelper.IsOfflineLikeException(ex),
-                            UserFriendlyErrorHelper.FormatNetworkError(ex, False),
-                            $"監視チェック中に予期しないエラーが発生しました。{Environment.NewLine}{UserFriendlyErrorHelper.ExtractInnermostMessage(ex)}")
+                                  UserFriendlyErrorHelper.FormatNetworkError(ex, False),
+                                  $"監視チェック中に予期しないエラーが発生しました。{Environment.NewLine}{UserFriendlyErrorHelper.ExtractInnermostMessage(ex)}")
             SetStatusMessage("チェック中にエラーが発生しました。")
             ' Scheduled runs report errors only in the status bar and never open a dialog.
             If Not isScheduled Then

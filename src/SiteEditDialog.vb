@@ -114,7 +114,7 @@ Partial Public Class SiteEditDialog
 
         ' パネル高さもボタンに合わせて拡張
         Dim minPanelHeight As Integer = btnOk.Height + btnOk.Margin.Vertical +
-                                      pnlButtons.Padding.Vertical + 6
+                                        pnlButtons.Padding.Vertical + 6
         ' Max only ever grows the panel. With designer sizes the minimum is 34 + 4 + 20 + 6 =
         ' 64, so the 56-pixel panel grows to 64.
         pnlButtons.Height = Math.Max(pnlButtons.Height, minPanelHeight)
